@@ -310,7 +310,7 @@ Partial Public Class frmMT0404
             End If
             mblnFkeyUse(F実行) = False
             mblnFkeyUse(F担当) = True
-            mblnFkeyUse(F設定) = False
+            mblnFkeyUse(F設定) = True
             subFkey_Function()
 
             ' Rows are cleared and then the row count set to 0, so the sheets start with no rows.
@@ -491,7 +491,9 @@ Partial Public Class frmMT0404
             Case 14
             Case 15
             Case 16
-            Case F設定
+            Case F設定      ' 運用設定
+                Dim frm As New frmMT0404_設定
+                If frm.ShowDialog() = Windows.Forms.DialogResult.Yes Then subSaveMyXML()
         End Select
     End Sub
     Private Sub subSaveMyXML()

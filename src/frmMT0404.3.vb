@@ -194,7 +194,7 @@ Partial Public Class frmMT0404
             Me.mintPosX1_mrsBUMON = Me.mintPosX2_mrsJAN + .ColumnHeaders(1, 0).Size.Width
             Me.mintPosX1_mrsBUMON = Me.mintPosX1_mrsBUMON + .ColumnHeaders(2, 0).Size.Width
             Me.mintPosX1_mrsBUMON = Me.mintPosX1_mrsBUMON + .ColumnHeaders(3, 0).Size.Width
-            Me.mintPosX2_mrsBUMON = Me.mintPosX1_mrsBUMON + .ColumnHeaders(3, 0).Size.Width
+            Me.mintPosX2_mrsBUMON = Me.mintPosX1_mrsBUMON + .ColumnHeaders(4, 0).Size.Width
 
         End With
 

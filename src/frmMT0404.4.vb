@@ -243,9 +243,6 @@ Partial Public Class frmMT0404
 
                 ' [CheckOff/On時]イベント処理
             Case GrapeCity.Win.ElTabelle.CellNotifyEvents.Check
-            ' Only a notification equal to F検索 toggles the delete check. The sheet cell and
-            ' gudtMeisai are set to the same value, and totals are recomputed.
-            Case F検索
                 If CInt(mrsMEISAI.Item(i, "chkDelete").Value) = 0 Then
                     mrsMEISAI.Item(i, "chkDelete").Value = 1
                     gudtMeisai(i + C_OFSET).intchkDelete = 1

@@ -10,8 +10,8 @@ Public Class frmMT0404_設定
     Dim Fkey() As Boolean = New Boolean(24) {}
 
     ''' <summary>
-    ''' Slots 2 to 10 hold the controls numbered 3 to 11, so each index is the control number minus
-    ''' 1. Slots 0 and 1 stay empty.
+    ''' Slots 2 to 10 hold the controls numbered 3 to 11. Item i of gudt項目Data (2 店舗 to 7 伝票番号)
+    ''' uses slot i + 3, the row of controls i + 4.
     ''' </summary>
     Dim mrbn(10) As System.Windows.Forms.RadioButton
     Dim mcboUse(10) As System.Windows.Forms.ComboBox
@@ -174,26 +174,26 @@ Public Class frmMT0404_設定
         Dim intValue As Integer
 
         For i = 2 To 7
-            subSetComboBox(mcboUse(i), gudt項目Data(i).intLevel)
-            subSetComboBox(mcboInit(i), gudt項目Data(i).intInit)
+            subSetComboBox(mcboUse(i + 3), gudt項目Data(i).intLevel)
+            subSetComboBox(mcboInit(i + 3), gudt項目Data(i).intInit)
 
             intValue = fncCheck_CInt(gudt項目Data(i).strNewSet.Trim)
 
             ' Rows 2 and 3 show the ini values rather than strNewSet. Saving still writes the
             ' shown text back into strNewSet.
             Select Case i
-                Case 2      '区分
-                    mtxtValue(i).Text = gintIni処理店舗.ToString
-                Case 3      '振替伝票印刷
-                    mtxtValue(i).Text = glngIni担当者.ToString
+                Case 2      '店舗
+                    mtxtValue(i + 3).Text = gintIni処理店舗.ToString
+                Case 3      '担当者
+                    mtxtValue(i + 3).Text = glngIni担当者.ToString
                 Case Else   '上記以外
-                    mtxtValue(i).Text = gudt項目Data(i).strNewSet
+                    mtxtValue(i + 3).Text = gudt項目Data(i).strNewSet
             End Select
 
             ' If several rows have a focus value, each Checked assignment clears the one before
             ' it, so the last such row stays checked.
             If 0 < gudt項目Data(i).intFocus Then
-                mrbn(i).Checked = True
+                mrbn(i + 3).Checked = True
             End If
 
         Next i
@@ -230,11 +230,11 @@ Public Class frmMT0404_設定
             With gudt項目Data(i)
                 ' SelectedIndex 0 ("する") becomes 1 and 1 ("しない") becomes 0, the inverse of
                 ' subSetComboBox. Any nonzero level that was read in is saved as 1.
-                .intLevel = mcboUse(i).SelectedIndex Xor 1
-                .intInit = mcboInit(i).SelectedIndex Xor 1
+                .intLevel = mcboUse(i + 3).SelectedIndex Xor 1
+                .intInit = mcboInit(i + 3).SelectedIndex Xor 1
                 ' The radio buttons share GroupBox1, so at most one row is saved with focus 1.
-                .intFocus = IIf(mrbn(i).Checked, 1, 0)
-                .strNewSet = mtxtValue(i).Text
+                .intFocus = IIf(mrbn(i + 3).Checked, 1, 0)
+                .strNewSet = mtxtValue(i + 3).Text
             End With
 
         Next i
