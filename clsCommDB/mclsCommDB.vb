@@ -32,7 +32,7 @@ Public Class mclsCommDB
     Public gintSYS_TYPE As Integer
     Public mintIdotzSEQ_999 As Integer
 
-    Private mstrPath As String = IO.Path.GetDirectoryName(GetType(mclsCommDB).Assembly.Location) & C_FILE_共通初期設定
+    Private mstrPath As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("\"c, "/"c) & C_FILE_共通初期設定
 
     Public Sub New()
         Dim xsr As New Xml.Serialization.XmlSerializer(GetType(XmlIni))

@@ -91,7 +91,7 @@ Module modMT0404
 #End Region
 
 #Region "起動情報"
-    Public gstrAPL_PATH As String = IO.Path.GetDirectoryName(GetType(modMT0404).Assembly.Location)
+    Public gstrAPL_PATH As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("\"c, "/"c)
     Public gstrName As String = ""
     Public gstrVER As String = ""
     Public gstrPGMID As String = "MT0404"
@@ -210,7 +210,7 @@ Module modMT0404
     End Function
 
     ''' <summary>行の値を構造体の同名項目へ（項目名の先頭 intKeta 文字を除いた名前が列名）</summary>
-    Public Function fncRowToData(ByVal row As DataRow, ByVal objData As Object, ByVal intKeta As Integer) As Object
+    Public Function fncRowToData(ByVal row As DataRow, ByVal objData As ValueType, ByVal intKeta As Integer) As ValueType
         For Each fld As Reflection.FieldInfo In objData.GetType.GetFields
             Dim strCol As String = fld.Name.Substring(intKeta)
             If row.Table.Columns.Contains(strCol) Then fld.SetValue(objData, Convert.ChangeType(row(strCol), fld.FieldType))

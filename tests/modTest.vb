@@ -5,7 +5,7 @@ Imports System.Reflection
 ''' テスト共通：データベース・設定ファイルの初期化、画面の起動、モーダル画面への応答
 ''' </summary>
 Module modTest
-    Public ReadOnly gstrDir As String = IO.Path.GetDirectoryName(GetType(modTest).Assembly.Location)
+    Public ReadOnly gstrDir As String = AppDomain.CurrentDomain.BaseDirectory
     Private WithEvents mtimAnswer As New Timer With {.Interval = 50}
     Private ReadOnly mqueAnswer As New Queue(Of Action(Of Form))
     ''' <summary>応答したモーダル画面の文言（MessageBox は本文）</summary>

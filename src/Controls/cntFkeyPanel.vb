@@ -121,8 +121,13 @@ Namespace Global.cntFkeyPanel
                 RaiseEvent cntFkey_Mouse(True, intKey)
             Else
                 If btnKey.ClientRectangle.Contains(btnKey.PointToClient(Control.MousePosition)) Then
-                    '入力中の項目のチェック。誤りの時は押さなかった事にする（フォーカスはその項目のまま）
-                    If Me.FindForm.Validate() Then cntFkey_Down_Chk(CInt(btnKey.Tag))
+                    Dim ctlPrev As Control = Me.FindForm.ActiveControl
+                    btnKey.Select()
+                    If btnKey.Focused Then
+                        cntFkey_Down_Chk(CInt(btnKey.Tag))
+                    ElseIf ctlPrev IsNot Nothing Then
+                        ctlPrev.Focus()
+                    End If
                 End If
                 RaiseEvent cntFkey_Mouse(False, intKey)
             End If

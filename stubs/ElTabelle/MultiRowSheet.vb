@@ -27,6 +27,7 @@ Namespace GrapeCity.Win.ElTabelle
 
         Friend Const C_HEAD_H As Integer = 20   ' 列ヘッダ1段の高さ
         Friend Const C_ROW_H As Integer = 22    ' セル1段の高さ
+        Private Shared ReadOnly C_EDIT_BACK As Color = Color.FromArgb(255, 255, 208)    ' 入力中のセルの色
 
         Public Event LeaveCell(ByVal sender As Object, ByVal e As MLeaveCellEventArgs)
         Public Event EnterEdit(ByVal sender As Object, ByVal e As MEnterEditEventArgs)
@@ -420,11 +421,13 @@ Namespace GrapeCity.Win.ElTabelle
                 TryMove(Function() FirstCell(0), MoveStatus.Move)
             End If
             If mEditor.Visible AndAlso Not mEditor.Focused Then mEditor.Focus()
+            mEditor.BackColor = C_EDIT_BACK
             Invalidate()
         End Sub
 
         Protected Overrides Sub OnLeave(ByVal e As EventArgs)
             MyBase.OnLeave(e)
+            If Not KeepHighlighted Then mEditor.BackColor = SystemColors.Window
             Invalidate()
         End Sub
 #End Region
@@ -522,7 +525,6 @@ Namespace GrapeCity.Win.ElTabelle
             mSheet = sheet
             BorderStyle = System.Windows.Forms.BorderStyle.None
             AutoSize = False
-            BackColor = Color.FromArgb(255, 255, 208)
             Visible = False
         End Sub
 
