@@ -109,28 +109,31 @@ Namespace Global.cntFkeyPanel
         End Sub
 
         ''' <summary>
-        ''' マウス押下で cntFkey_Mouse(True)。離した時に入力中の項目をチェックし、
-        ''' 正しければ cntFkey_Down、最後に cntFkey_Mouse(False)
+        ''' マウス押下で cntFkey_Mouse(True)（入力中の項目を離れる前）。離した時にボタンへフォーカスを移し
+        ''' （入力中の項目のチェック）、移れたら cntFkey_Down、最後に cntFkey_Mouse(False)
         ''' </summary>
         Private Sub btnKey_FkeyMouse(ByVal sender As Object, ByVal blnDown As Boolean)
             Dim btnKey As Control = CType(sender, Control)
             Dim intKey As Integer = CInt(btnKey.Tag)
+            Dim ctlPrev As Control
 
             If mintDispNo = 2 Then intKey += 12
             If blnDown Then
                 RaiseEvent cntFkey_Mouse(True, intKey)
-            Else
-                If btnKey.ClientRectangle.Contains(btnKey.PointToClient(Control.MousePosition)) Then
-                    Dim ctlPrev As Control = Me.FindForm.ActiveControl
-                    btnKey.Select()
-                    If btnKey.Focused Then
-                        cntFkey_Down_Chk(CInt(btnKey.Tag))
-                    ElseIf ctlPrev IsNot Nothing Then
-                        ctlPrev.Focus()
-                    End If
-                End If
-                RaiseEvent cntFkey_Mouse(False, intKey)
+                Exit Sub
             End If
+
+            If btnKey.ClientRectangle.Contains(btnKey.PointToClient(Control.MousePosition)) Then
+                ctlPrev = Me.FindForm.ActiveControl
+                btnKey.Select()
+                If btnKey.Focused Then
+                    cntFkey_Down_Chk(CInt(btnKey.Tag))
+                ElseIf ctlPrev IsNot Nothing Then
+                    '入力誤りで移れない時は元の項目へ戻す（Mono ではフォーカスが外れたままになる為）
+                    ctlPrev.Focus()
+                End If
+            End If
+            RaiseEvent cntFkey_Mouse(False, intKey)
         End Sub
 
         ''' <summary>メッセージ行を上に、ボタンを4個ずつ3組で下に並べる</summary>
@@ -149,7 +152,7 @@ Namespace Global.cntFkeyPanel
         End Sub
 
         ''' <summary>
-        ''' ファンクションキーのボタン。マウスでは押下・離したを知らせるだけ（フォーカスは自分で移さない）
+        ''' ファンクションキーのボタン。マウスは押下・離したを知らせるだけ（押下でフォーカスを取らない）
         ''' </summary>
         Private Class cntFkeyButton
             Inherits Button

@@ -7,11 +7,14 @@
 '    シートの KeyDown（フォームのハンドラ）→ 未処理ならシートの動作（Shortcuts・矢印・チェックセルの Space）の順で、
 '    キーボードと同じ。フォームの KeyPreview（frmMT0404_KeyDown）はこの経路では通らない。
 '    文字の入力は ActiveCell.Text に書く（入力中の文字になる）。
-'    SendKeys.SendWait（例 "4901234567894{ENTER}"）も Mono + Xvfb で編集用 TextBox に届く（フォームが表示され、
-'    シートにフォーカスがある時）。
+'    本物のキー入力は xdotool（xdotool windowfocus でフォームの窓にフォーカスを与えてから type / key）で通ることを確認済み。
+'    SendKeys.SendWait は Mono + Xvfb（ウィンドウマネージャなし）では、フォームの窓がアクティブな時だけ届き、それでも
+'    {ENTER}・矢印・F キーなどの KeyDown だけで文字（KeyPress）は入らない。また Mono + Xvfb ではモーダル画面を閉じた後
+'    どのコントロールにもフォーカスが無くなる（シートに限らない）ため、キーで続ける時は Focus() を呼び直す。
 '  ・マウス : シートの Protected OnMouseDown(New MouseEventArgs(MouseButtons.Left, 回数, x, y, 0)) をリフレクションで呼ぶ。
 '    x, y はシートの座標：x = RowHeaders.GetColumnWidth(0) + 左にあるセルの ColumnHeaders(列, 行).Size.Width の合計、
-'    y = 列ヘッダ 2段（C_HEAD_H 各 20）+ 行（MRow）ごとに 2段（C_ROW_H 各 22）。回数 2 でダブルクリック（DoubleClick）。
+'    y = 2 × H（列ヘッダ2段、H = ColumnHeaders(0, 0).Size.Height）+（MRow × 2 + 段）× 行の高さ（22 × H / 20）。
+'    幅・高さはフォームの自動スケールで拡大される（上の値はその後の値）。回数 2 でダブルクリック（DoubleClick）。
 Imports System.ComponentModel
 
 Namespace GrapeCity.Win.ElTabelle
@@ -25,8 +28,6 @@ Namespace GrapeCity.Win.ElTabelle
         Inherits UserControl
         Implements ISupportInitialize
 
-        Friend Const C_HEAD_H As Integer = 20   ' 列ヘッダ1段の高さ
-        Friend Const C_ROW_H As Integer = 22    ' セル1段の高さ
         Private Shared ReadOnly C_EDIT_BACK As Color = Color.FromArgb(255, 255, 208)    ' 入力中のセルの色
 
         Public Event LeaveCell(ByVal sender As Object, ByVal e As MLeaveCellEventArgs)
@@ -57,6 +58,7 @@ Namespace GrapeCity.Win.ElTabelle
         Private mClickCell As Cell
         Private mintClickTick As Integer
         Private menmEditType As EditType = EditType.OverwriteCell
+        Private menmScrollBars As System.Windows.Forms.ScrollBars
         Private ReadOnly mEditor As New SheetEditor(Me)
         Private ReadOnly mVScroll As New VScrollBar With {.Dock = DockStyle.Right, .Visible = False, .TabStop = False}
 
@@ -190,9 +192,10 @@ Namespace GrapeCity.Win.ElTabelle
 
         Public Property ScrollBars As System.Windows.Forms.ScrollBars
             Get
-                Return If(mVScroll.Visible, System.Windows.Forms.ScrollBars.Vertical, System.Windows.Forms.ScrollBars.None)
+                Return menmScrollBars
             End Get
             Set(ByVal value As System.Windows.Forms.ScrollBars)
+                menmScrollBars = value
                 mVScroll.Visible = (value And System.Windows.Forms.ScrollBars.Vertical) <> 0
             End Set
         End Property
@@ -209,13 +212,13 @@ Namespace GrapeCity.Win.ElTabelle
 #End Region
 
 #Region "操作"
-        ''' <summary>全行のセルを空（テンプレートの初期値）に戻す。行数はそのまま</summary>
+        ''' <summary>全行のセルを空（テンプレートの初期値）に、行ヘッダを行番号に戻す。行数はそのまま</summary>
         Public Sub Clear()
             For Each r As MRow In Rows
                 For Each c As Cell In r.Cells
                     c.Reset()
                 Next
-                r.Caption = ""
+                r.Caption = Nothing
             Next
             If mActive IsNot Nothing Then LoadEditor()
             Invalidate()
@@ -228,6 +231,7 @@ Namespace GrapeCity.Win.ElTabelle
                 Case MKeyAction.MoveToLeftCell
                     TryMove(Function() NextCell(-1), MoveStatus.Move)
                 Case MKeyAction.CellTopLeft
+                    ' 行の左上（先頭）のセル
                     TryMove(Function() If(mActive Is Nothing OrElse Not mActive.Owner.Cells(0).CanActivate, Nothing, mActive.Owner.Cells(0)), MoveStatus.Move)
                 Case MKeyAction.CellRight
                     TryMove(AddressOf RightCell, MoveStatus.Move)
@@ -320,9 +324,10 @@ Namespace GrapeCity.Win.ElTabelle
             End Try
         End Sub
 
-        ' アクティブセルを替える（前のセルへ入力中の文字を確定する）
+        ' アクティブセルを替える（前のセルへ入力中の文字を確定する）。同じセルなら何もしない
         Private Sub SetActive(ByVal c As Cell)
-            If mActive IsNot Nothing AndAlso mActive IsNot c Then mActive.Commit(mEditor.Text)
+            If c Is mActive Then Exit Sub
+            If mActive IsNot Nothing Then mActive.Commit(mEditor.Text)
             mActive = c
             Dim r As Integer = ActiveMRowIndex
             If r < mintTop Then mintTop = r
@@ -400,7 +405,7 @@ Namespace GrapeCity.Win.ElTabelle
                 TryMove(Function() c, MoveStatus.Move)
                 If mActive Is c AndAlso c.T.Kind = "C" Then RaiseEvent CellNotify(Me, New MCellNotifyEventArgs)
             End If
-            If mEditor.Visible Then mEditor.Focus()
+            If mActive IsNot Nothing Then mEditor.Focus()
             If blnDouble Then OnDoubleClick(EventArgs.Empty)
         End Sub
 
@@ -416,11 +421,21 @@ Namespace GrapeCity.Win.ElTabelle
             EnterSheet()
         End Sub
 
+        ''' <summary>
+        ''' フォーカスは編集用 TextBox へ直接移す（Mono ではシート自身が Focus を受けるとフォームの ActiveControl が
+        ''' 替わらず、次に TextBox へ移る時に前のコントロールの Validated がもう一度出るため）
+        ''' </summary>
+        Public Shadows Function Focus() As Boolean
+            EnterSheet()
+            If mActive Is Nothing Then MyBase.Focus()
+            Return ContainsFocus
+        End Function
+
         Private Sub EnterSheet()
             If mActive Is Nothing AndAlso Not mblnMouse AndAlso Control.MouseButtons = MouseButtons.None Then
                 TryMove(Function() FirstCell(0), MoveStatus.Move)
             End If
-            If mEditor.Visible AndAlso Not mEditor.Focused Then mEditor.Focus()
+            If mActive IsNot Nothing AndAlso Not mEditor.Focused Then mEditor.Focus()
             mEditor.BackColor = C_EDIT_BACK
             Invalidate()
         End Sub
@@ -434,17 +449,17 @@ Namespace GrapeCity.Win.ElTabelle
 
 #Region "表示"
         Private Function VisibleMRows() As Integer
-            Return Math.Max(1, (ClientSize.Height - 2 * C_HEAD_H) \ (2 * C_ROW_H))
+            Return Math.Max(1, (ClientSize.Height - 2 * mTemplate.HeadH) \ (2 * mTemplate.RowH))
         End Function
 
         Private Function CellRect(ByVal r As Integer, ByVal t As TemplateCell) As Rectangle
-            Return New Rectangle(mTemplate.RowHeaderWidth + t.X, 2 * C_HEAD_H + ((r - mintTop) * 2 + t.Row) * C_ROW_H, t.Width, C_ROW_H)
+            Return New Rectangle(mTemplate.RowHeaderWidth + t.X, 2 * mTemplate.HeadH + ((r - mintTop) * 2 + t.Row) * mTemplate.RowH, t.Width, mTemplate.RowH)
         End Function
 
         Private Function HitTest(ByVal x As Integer, ByVal y As Integer) As Cell
-            If x < mTemplate.RowHeaderWidth OrElse y < 2 * C_HEAD_H Then Return Nothing
-            Dim r As Integer = mintTop + (y - 2 * C_HEAD_H) \ (2 * C_ROW_H)
-            Dim intRow As Integer = ((y - 2 * C_HEAD_H) \ C_ROW_H) Mod 2
+            If x < mTemplate.RowHeaderWidth OrElse y < 2 * mTemplate.HeadH Then Return Nothing
+            Dim r As Integer = mintTop + (y - 2 * mTemplate.HeadH) \ (2 * mTemplate.RowH)
+            Dim intRow As Integer = ((y - 2 * mTemplate.HeadH) \ mTemplate.RowH) Mod 2
             If r >= Rows.Count Then Return Nothing
             x -= mTemplate.RowHeaderWidth
             Return Rows(r).Cells.Find(Function(c) c.T.Row = intRow AndAlso c.T.X <= x AndAlso x < c.T.X + c.T.Width)
@@ -470,6 +485,14 @@ Namespace GrapeCity.Win.ElTabelle
             mEditor.Bounds = New Rectangle(rc.X, rc.Y + 1, Math.Max(rc.Width, 1), Math.Max(rc.Height, 1))
         End Sub
 
+        ' フォームの自動スケールに合わせて列幅・高さも拡大する
+        Protected Overrides Sub ScaleControl(ByVal factor As SizeF, ByVal specified As BoundsSpecified)
+            MyBase.ScaleControl(factor, specified)
+            ' Mono は位置と大きさで2回呼ぶため、大きさの時だけ
+            If (specified And BoundsSpecified.Width) <> 0 Then mTemplate.Scale(factor)
+            UpdateScroll()
+        End Sub
+
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
             MyBase.OnResize(e)
             UpdateScroll()
@@ -478,14 +501,14 @@ Namespace GrapeCity.Win.ElTabelle
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             Dim g As Graphics = e.Graphics
             Dim intRH As Integer = mTemplate.RowHeaderWidth
-            DrawBox(g, New Rectangle(0, 0, intRH, 2 * C_HEAD_H), SystemColors.Control, "", 0)
+            DrawBox(g, New Rectangle(0, 0, intRH, 2 * mTemplate.HeadH), SystemColors.Control, "", 0)
             For Each t As TemplateCell In mTemplate.List
-                DrawBox(g, New Rectangle(intRH + t.X, t.Row * C_HEAD_H, t.Width, C_HEAD_H), SystemColors.Control, t.Caption, TextFormatFlags.HorizontalCenter)
+                DrawBox(g, New Rectangle(intRH + t.X, t.Row * mTemplate.HeadH, t.Width, mTemplate.HeadH), SystemColors.Control, t.Caption, TextFormatFlags.HorizontalCenter)
             Next
-            g.SetClip(New Rectangle(0, 2 * C_HEAD_H, ClientSize.Width, ClientSize.Height))
+            g.SetClip(New Rectangle(0, 2 * mTemplate.HeadH, ClientSize.Width, ClientSize.Height))
             For r As Integer = mintTop To Math.Min(Rows.Count - 1, mintTop + VisibleMRows())
                 Dim colBack As Color = MRowColorPattern(If(AlternateMRowColor, r Mod MRowColorPattern.Length, 0))
-                DrawBox(g, New Rectangle(0, CellRect(r, mTemplate.List(0)).Y, intRH, 2 * C_ROW_H), SystemColors.Control, Rows(r).Caption, TextFormatFlags.HorizontalCenter)
+                DrawBox(g, New Rectangle(0, CellRect(r, mTemplate.List(0)).Y, intRH, 2 * mTemplate.RowH), SystemColors.Control, If(Rows(r).Caption, (r + 1).ToString), TextFormatFlags.HorizontalCenter)
                 For Each c As Cell In Rows(r).Cells
                     Dim rc As Rectangle = CellRect(r, c.T)
                     If c.T.Kind = "C" Then

@@ -90,6 +90,8 @@ Namespace GrapeCity.Win.ElTabelle
     ''' <summary>シートのレイアウト。Cells(列, 行) が新しい行のセルの元になる</summary>
     Public Class Template
         Friend RowHeaderWidth As Integer = 40
+        Friend HeadH As Integer = 20    ' 列ヘッダ1段の高さ
+        Friend RowH As Integer = 22     ' セル1段の高さ
         Friend ReadOnly List As New List(Of TemplateCell)
 
         Friend Sub New(ByVal strText As String)
@@ -113,6 +115,16 @@ Namespace GrapeCity.Win.ElTabelle
             Next
         End Sub
 
+        Friend Sub Scale(ByVal factor As SizeF)
+            RowHeaderWidth = CInt(RowHeaderWidth * factor.Width)
+            HeadH = CInt(HeadH * factor.Height)
+            RowH = CInt(RowH * factor.Height)
+            For Each t As TemplateCell In List
+                t.Width = CInt((t.X + t.Width) * factor.Width) - CInt(t.X * factor.Width)
+                t.X = CInt(t.X * factor.Width)
+            Next
+        End Sub
+
         Public ReadOnly Property Cells(ByVal intCol As Integer, ByVal intRow As Integer) As TemplateCell
             Get
                 Return List.Find(Function(c) c.Col = intCol AndAlso c.Row = intRow)
@@ -124,7 +136,7 @@ Namespace GrapeCity.Win.ElTabelle
     Public Class TemplateCell
         Friend Col, Row, X, Width As Integer
         Friend Key, Kind As String
-        Friend Sheet As Control
+        Friend Sheet As MultiRowSheet
         Private mstrCaption As String
         Public CanActivate As Boolean           ' 新しい行のセルの入力可否
         Public Text As String = ""              ' 新しい行のセルの文字
@@ -151,7 +163,7 @@ Namespace GrapeCity.Win.ElTabelle
 
         Public ReadOnly Property Size As Size
             Get
-                Return New Size(Width, MultiRowSheet.C_HEAD_H)
+                Return New Size(Width, Sheet.Template.HeadH)
             End Get
         End Property
 
@@ -167,11 +179,11 @@ Namespace GrapeCity.Win.ElTabelle
         End Function
     End Class
 
-    ''' <summary>1行（MRow）。行ヘッダの表示文字 Caption を持つ</summary>
+    ''' <summary>1行（MRow）。行ヘッダの表示文字 Caption を持つ（設定がなければ行番号を表示）</summary>
     Public Class MRow
         Friend ReadOnly Cells As New List(Of Cell)
         Private ReadOnly mSheet As Control
-        Private mstrCaption As String = ""
+        Private mstrCaption As String
 
         Friend Sub New(ByVal sheet As MultiRowSheet, ByVal tmpl As Template)
             mSheet = sheet
