@@ -11,6 +11,7 @@ Module modTest
     ''' <summary>応答したモーダル画面の文言（MessageBox は本文）</summary>
     Public ReadOnly glstMsg As New List(Of String)
     Private ReadOnly mlstAnswered As New List(Of Form)
+    Private mdtm待ち As Date = Now
 
     ''' <summary>テストデータと設定ファイルを元に戻し、DBに接続する</summary>
     Public Sub subReset()
@@ -29,8 +30,8 @@ Module modTest
     End Sub
 
     ''' <summary>Sub Main と同じく frmMT0404 を作って表示する</summary>
-    Public Function fncStart() As frmMT0404
-        subReset()
+    Public Function fncStart(Optional ByVal blnReset As Boolean = True) As frmMT0404
+        If blnReset Then subReset()
         Dim frm As New frmMT0404
         frm.Show()
         subWait()
@@ -45,6 +46,77 @@ Module modTest
         Loop
     End Sub
 
+    ''' <summary>Protected のイベントメソッド（OnKeyDown など）を呼ぶ＝キーボード・マウスと同じ経路</summary>
+    Public Sub subRaise(ByVal obj As Object, ByVal strMethod As String, ByVal e As EventArgs)
+        obj.GetType.GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {e.GetType}, Nothing).Invoke(obj, New Object() {e})
+        subWait(30)
+    End Sub
+
+    ''' <summary>キーを押す（シートは編集用の TextBox へ）</summary>
+    Public Sub subKey(ByVal ctl As Control, ByVal ParamArray keys() As Keys)
+        If TypeOf ctl Is GrapeCity.Win.ElTabelle.MultiRowSheet Then ctl = ctl.Controls.OfType(Of TextBox).First
+        For Each k As Keys In keys
+            subRaise(ctl, "OnKeyDown", New KeyEventArgs(k))
+        Next
+    End Sub
+
+    ''' <summary>シートの入力中のセルに書いて Enter（Nothing はそのまま Enter）</summary>
+    Public Sub subInput(ByVal mrs As GrapeCity.Win.ElTabelle.MultiRowSheet, ByVal ParamArray strText() As String)
+        For Each str As String In strText
+            If str IsNot Nothing Then mrs.ActiveCell.Text = str
+            subKey(mrs, Keys.Enter)
+        Next
+    End Sub
+
+    ''' <summary>1行入力：商品コード・数量・原単価・売単価</summary>
+    Public Sub subLine(ByVal mrs As GrapeCity.Win.ElTabelle.MultiRowSheet, ByVal strJAN As String, ByVal strKOSU As String)
+        subInput(mrs, strJAN, strKOSU, Nothing, Nothing)
+    End Sub
+
+    ''' <summary>新規伝票（伝票番号 Enter で採番、上段1行・下段2行）を F12 で登録する</summary>
+    Public Sub subNewSlip(ByVal frm As frmMT0404)
+        subKey(frm.txtDenp, Keys.Enter)
+        subLine(frm.mrs1Line, "4900000000011", "1")
+        subLine(frm.mrsMEISAI, "4900000000028", "2")
+        subLine(frm.mrsMEISAI, "4900000000035", "1")
+        subAnswer(fncResult(DialogResult.Yes))
+        subKey(frm, Keys.F12)
+    End Sub
+
+    Public Function fncFind(Of T As Control)(ByVal ctl As Control, Optional ByVal strText As String = Nothing) As T
+        For Each c As Control In ctl.Controls
+            If TypeOf c Is T AndAlso (strText Is Nothing OrElse c.Text = strText) Then Return CType(c, T)
+            Dim f As T = fncFind(Of T)(c, strText)
+            If f IsNot Nothing Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>一覧でコードの行（Nothing は先頭行）を選んでダブルクリック（strFind は検索欄へ）</summary>
+    Public Function fncPick(ByVal strCD As String, Optional ByVal strFind As String = Nothing) As Action(Of Form)
+        Return Sub(f)
+                   If strFind IsNot Nothing Then fncFind(Of TextBox)(f).Text = strFind
+                   Dim lvw As ListView = fncFind(Of ListView)(f)
+                   For Each itm As ListViewItem In lvw.Items
+                       itm.Selected = If(strCD Is Nothing, itm.Index = 0, itm.Text.Trim = strCD)
+                   Next
+                   subRaise(lvw, "OnDoubleClick", EventArgs.Empty)
+               End Sub
+    End Function
+
+    ''' <summary>パスワード画面に入力してＯＫ</summary>
+    Public Function fncPassWord(ByVal strPass As String) As Action(Of Form)
+        Return Sub(f)
+                   fncFind(Of TextBox)(f).Text = strPass
+                   fncFind(Of Button)(f, "ＯＫ").PerformClick()
+               End Sub
+    End Function
+
+    Public Function fncDB(ByVal strSQL As String) As String
+        Dim dtb As DataTable = fncSelect(strSQL)
+        Return String.Join(";", dtb.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(o) o.ToString))))
+    End Function
+
     ''' <summary>次に開くモーダル画面へ、順に応答する</summary>
     Public Sub subAnswer(ByVal ParamArray acts() As Action(Of Form))
         For Each act As Action(Of Form) In acts
@@ -58,16 +130,20 @@ Module modTest
     End Function
 
     Private Sub mtimAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtimAnswer.Tick
-        If mqueAnswer.Count = 0 Then mtimAnswer.Stop() : Exit Sub
         mlstAnswered.RemoveAll(Function(f) Not f.Visible)
-        For Each f As Form In Application.OpenForms
-            If f.Modal AndAlso f.Visible AndAlso Not mlstAnswered.Contains(f) Then
-                Dim fld As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                glstMsg.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
-                mlstAnswered.Add(f)
-                mqueAnswer.Dequeue()(f)
-                Exit For
-            End If
-        Next
+        ' 後から開いた（一番上の）応答前のモーダル画面へ
+        Dim frm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not mlstAnswered.Contains(f))
+        If frm Is Nothing Then mdtm待ち = Now : Exit Sub
+        Dim fld As FieldInfo = frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim strMsg As String = If(fld Is Nothing, frm.Text, CStr(fld.GetValue(frm)))
+        If mqueAnswer.Count = 0 Then
+            ' 応答の用意が無い画面は 3 秒で閉じる（テストを止めない）
+            If Now < mdtm待ち.AddSeconds(3) Then Exit Sub
+            strMsg = "（応答なし）" & strMsg
+            mqueAnswer.Enqueue(fncResult(DialogResult.Cancel))
+        End If
+        glstMsg.Add(strMsg)
+        mlstAnswered.Add(frm)
+        mqueAnswer.Dequeue()(frm)
     End Sub
 End Module

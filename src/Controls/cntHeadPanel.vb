@@ -31,7 +31,7 @@ Namespace Global.cntHaedPanel
             With mflpLine
                 .Dock = DockStyle.Bottom
                 .Height = 26
-                .Padding = New Padding(264, 0, 0, 0)    '左下は処理区分の表示欄
+                .Padding = New Padding(310, 0, 0, 0)    '左下は処理区分の表示欄
                 .WrapContents = False
                 For i = 1 To 9
                     mlblName(i).Font = New Font(Me.Font.FontFamily, 10)
