@@ -205,8 +205,13 @@ Public Class JobTests
             subInput(.mrsMEISAI, "0")
             Assert.Equal("BUMON", .mrsMEISAI.ActiveCellKey)
             Assert.Equal("部門扱い", .mrsMEISAI(0, "JAN_NM").Text)
+            ' 部門セルの右寄りをダブルクリックして部門検索
+            Dim intX As Integer = .mrsMEISAI.RowHeaders.GetColumnWidth(0) - 3
+            For intCol As Integer = 0 To 4
+                intX += .mrsMEISAI.ColumnHeaders(intCol, 0).Size.Width
+            Next
             subAnswer(fncPick("10"))
-            subKey(.mrsMEISAI, Keys.Home)
+            subRaise(.mrsMEISAI, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 2, intX, 2 * .mrsMEISAI.ColumnHeaders(0, 0).Size.Height + 5, 0))
             Assert.Equal("食品", .mrsMEISAI(0, "BUMON_NM").Text)
             subInput(.mrsMEISAI, "1", "500", "800")
             subAnswer(fncResult(DialogResult.Yes))

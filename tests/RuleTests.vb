@@ -1,0 +1,98 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' 業務の前提となる規則・分岐・エラーの経路
+''' </summary>
+Public Class RuleTests
+    Implements IDisposable
+
+    Private mfrm As frmMT0404
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
+    End Sub
+
+    <Fact> Public Sub Fキーは有効な時だけ_F12は伝票開始前は何もしない()
+        mfrm = fncStart()
+        subKey(mfrm, Keys.F12, Keys.F11)
+        Assert.Empty(glstMsg)
+        Assert.Equal("処理内容（商品の分解／商品の統合）を選択して下さい。マウス 又は ↑↓キー", mfrm.CntFP.mcntFPstrMsg)
+        subKey(mfrm.txtDenp, Keys.Enter)
+        Assert.False(mfrm.CntFP.mcntFPintF_FUNC(1))
+        subKey(mfrm, Keys.F1)
+        Assert.False(mfrm.IsDisposed)
+        subLine(mfrm.mrs1Line, "4900000000011", "1")
+        subAnswer(fncResult(DialogResult.OK))
+        subKey(mfrm, Keys.F12)
+        Assert.Equal("データが完全に入力されていません。 処理を中止します。", glstMsg.Last)
+    End Sub
+
+    <Fact> Public Sub 範囲外の店舗と無い日付は項目に留まり_マウスのF3ではメッセージなしで中止()
+        mfrm = fncStart()
+        For Each obj As Object() In {New Object() {mfrm.txtTenpo, "123456", "入力の値が正しくありません"}, New Object() {mfrm.txtSDate, "2026/02/30", "入力の日付が正しくありません"}}
+            Dim txt As NnsTextBox.NnsTextBox = CType(obj(0), NnsTextBox.NnsTextBox)
+            Dim e As New CancelEventArgs
+            txt.Text = CStr(obj(1))
+            subAnswer(fncResult(DialogResult.OK))
+            subRaise(txt, "OnValidating", e)
+            Assert.True(e.Cancel)
+            Assert.True(txt.NnsErrValue)
+            Assert.Equal(CStr(obj(2)), glstMsg.Last)
+        Next
+        mfrm.txtBiko.Text = "備考"
+        ' F3 をマウスで押す：押下 → 項目を離れる → クリック → 離す
+        Dim btn As Button = fncFind(Of Button)(mfrm.CntFP, "F3" & vbCrLf & "中止")
+        Dim mi As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        mi.Invoke(btn, New Object() {Message.Create(btn.Handle, &H201, IntPtr.Zero, IntPtr.Zero)})
+        Dim e2 As New CancelEventArgs
+        subRaise(mfrm.txtSDate, "OnValidating", e2)
+        btn.PerformClick()
+        mi.Invoke(btn, New Object() {Message.Create(btn.Handle, &H202, IntPtr.Zero, IntPtr.Zero)})
+        Assert.False(e2.Cancel)
+        Assert.Equal(2, glstMsg.Count)
+        Assert.Equal("", mfrm.txtBiko.Text)
+        Assert.True(NnsTextBox.NnsTextBox.NnsExitCheckSh)
+    End Sub
+
+    <Fact> Public Sub 誤った商品コードは未登録でカーソルが留まり_正しい行で星印の行が下がる()
+        mfrm = fncStart()
+        With mfrm
+            subKey(.txtDenp, Keys.Enter)
+            subLine(.mrs1Line, "4900000000011", "1")
+            For Each str As String() In {New String() {"4999999999999", "商品 未登録"}, New String() {"4900000000059", "商品 未登録"}, New String() {"12a", "商品コードは数字で入力して下さい"}}
+                subAnswer(fncResult(DialogResult.OK))
+                subInput(.mrsMEISAI, str(0))
+                Assert.Equal(str(1), glstMsg.Last)
+                Assert.Equal("JAN", .mrsMEISAI.ActiveCellKey)
+            Next
+            Assert.Equal("*", .mrsMEISAI.RowHeaders(0, 0, 0).Caption)
+            subLine(.mrsMEISAI, "4900000000028", "2")
+            Assert.Equal("1", .mrsMEISAI.RowHeaders(0, 0, 0).Caption)
+            Assert.Equal("*", .mrsMEISAI.RowHeaders(1, 0, 0).Caption)
+            Assert.Equal(1, .mrsMEISAI.ActiveMRowIndex)
+            Assert.Equal("600", .mrsMEISAI(0, "DKEI").Text)
+            Assert.Equal("400", .lblTDkei.Text)
+            Assert.Equal("500", .lblTUkei.Text)
+        End With
+    End Sub
+
+    <Fact> Public Sub 新規で既にある伝票番号と_変更で無い伝票とパスワード違い()
+        mfrm = fncStart()
+        subNewSlip(mfrm)
+        mfrm.txtDenp.Text = "1001"
+        subAnswer(fncResult(DialogResult.OK))
+        subKey(mfrm.txtDenp, Keys.Enter)
+        Assert.Equal("既にこの伝票はあります。 処理を中止します。", glstMsg.Last)
+        Assert.Equal(0, mfrm.mrs1Line.MaxMRows)
+
+        subAnswer(fncPassWord("1111"))
+        subKey(mfrm, Keys.F7)
+        Assert.Equal("新規登録", mfrm.lbl処理区分.Text)
+        subAnswer(fncPassWord("9999"))
+        subKey(mfrm, Keys.F7)
+        mfrm.txtDenp.Text = "1002"
+        subAnswer(fncResult(DialogResult.OK))
+        subKey(mfrm.txtDenp, Keys.Enter)
+        Assert.Equal("この組替伝票はありません。" & vbCrLf & "処理を中止します", glstMsg.Last)
+    End Sub
+End Class
