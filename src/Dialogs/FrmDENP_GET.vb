@@ -32,39 +32,17 @@ Public Class FrmDENP_GET
     Private WithEvents mlvw As ListView
 
     Public Sub New()
-        Dim lblGuide As New Label
-
-        Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.KeyPreview = True
-        Me.ClientSize = New Size(820, 420)
-
-        mlvw = New ListView
-        With mlvw
-            .Dock = DockStyle.Fill
-            .View = View.Details
-            .FullRowSelect = True
-            .GridLines = True
-            .MultiSelect = False
-            .HideSelection = False
-            .Columns.Add("処理日付", 100)
-            .Columns.Add("伝票日付", 100)
-            .Columns.Add("伝票番号", 90, HorizontalAlignment.Right)
-            .Columns.Add("店舗", 140)
-            .Columns.Add("担当者", 140)
-            .Columns.Add("メモ", 170)
-            .Columns.Add("SEQ", 60, HorizontalAlignment.Right)
+        subInitDialog(Me, 820, 420)
+        mlvw = fncNewList(Me)
+        With mlvw.Columns
+            .Add("処理日付", 100)
+            .Add("伝票日付", 100)
+            .Add("伝票番号", 90, HorizontalAlignment.Right)
+            .Add("店舗", 140)
+            .Add("担当者", 140)
+            .Add("メモ", 170)
+            .Add("SEQ", 60, HorizontalAlignment.Right)
         End With
-        lblGuide.Dock = DockStyle.Bottom
-        lblGuide.Height = 22
-        lblGuide.TextAlign = ContentAlignment.MiddleLeft
-        lblGuide.Text = " Enter・ダブルクリック:選択  Esc:中止"
-        Me.Controls.Add(mlvw)
-        Me.Controls.Add(lblGuide)
     End Sub
 
     ''' <summary>表示のたびに伝票を読み直す</summary>
@@ -98,41 +76,27 @@ Public Class FrmDENP_GET
         mlvw.BeginUpdate()
         mlvw.Items.Clear()
         Try
-            Using cmd As New Npgsql.NpgsqlCommand(strSQL, mcnnMate)
-                With cmd.Parameters
-                    .AddWithValue("KAISYA", gintInIKaisya)
-                    .AddWithValue("KUBN", IIf(glngIn振替Sub = 1, 11, 12))
-                    .AddWithValue("TENPO", gintIn店舗)
-                    .AddWithValue("S_DATE", gintIn処理日付)
-                    .AddWithValue("DDATE", gintIn伝票日付)
-                    .AddWithValue("TANTO", glngIn担当者)
-                    .AddWithValue("DENP", gintIn伝票番号)
-                    .AddWithValue("ATEN", gintIn店舗in)
-                End With
-                Using rdr As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
-                    While rdr.Read()
-                        lvi = New ListViewItem(New String() {
-                            Format(CInt(rdr("S_DATE")), "0000/00/00"),
-                            Format(CInt(rdr("DDATE")), "0000/00/00"),
-                            rdr("DENP").ToString,
-                            String.Format("{0,3} {1}", rdr("TENPO"), rdr("TENPO_NM")),
-                            String.Format("{0,3} {1}", rdr("TANTO"), rdr("TANTO_NM")),
-                            rdr("MEMO").ToString,
-                            rdr("SEQ").ToString})
-                        ' 戻り値用（店舗・区分のコード）
-                        lvi.Tag = New Integer() {CInt(rdr("TENPO")), CInt(rdr("KUBN"))}
-                        mlvw.Items.Add(lvi)
-                    End While
-                End Using
-            End Using
+            For Each row As DataRow In fncSelectCnn(mcnnMate, strSQL,
+                    "KAISYA", gintInIKaisya, "KUBN", IIf(glngIn振替Sub = 1, 11, 12),
+                    "TENPO", gintIn店舗, "S_DATE", gintIn処理日付, "DDATE", gintIn伝票日付,
+                    "TANTO", glngIn担当者, "DENP", gintIn伝票番号, "ATEN", gintIn店舗in).Rows
+                lvi = New ListViewItem(New String() {
+                    Format(CInt(row("S_DATE")), "0000/00/00"),
+                    Format(CInt(row("DDATE")), "0000/00/00"),
+                    row("DENP").ToString,
+                    String.Format("{0,3} {1}", row("TENPO"), row("TENPO_NM")),
+                    String.Format("{0,3} {1}", row("TANTO"), row("TANTO_NM")),
+                    row("MEMO").ToString,
+                    row("SEQ").ToString})
+                ' 戻り値用（店舗・区分のコード）
+                lvi.Tag = New Integer() {CInt(row("TENPO")), CInt(row("KUBN"))}
+                mlvw.Items.Add(lvi)
+            Next
         Catch ex As Exception
             MessageBox.Show("伝票の読込エラー" & vbCrLf & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         mlvw.EndUpdate()
-        If mlvw.Items.Count > 0 Then
-            mlvw.Items(0).Selected = True
-            mlvw.Items(0).Focused = True
-        End If
+        subSelectTop(mlvw)
     End Sub
 
     Private Sub FrmDENP_GET_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown

@@ -16,14 +16,9 @@ Public Class FrmMCalender
     Private WithEvents mbtnCancel As Button
 
     Public Sub New()
-        Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+        ' 大きさはカレンダーに合わせて下で決める
+        subInitDialog(Me, 0, 0)
         Me.Text = "カレンダー"
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.KeyPreview = True
 
         mcal = New MonthCalendar
         mcal.Location = New Point(10, 10)

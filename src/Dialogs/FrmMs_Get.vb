@@ -32,32 +32,15 @@ Namespace Global.clsMasterGet
         Private mtxtTo(1) As TextBox
         Private mpnlCond(1) As Panel
         Private WithEvents mlvw As ListView
-        Private mlblGuide As Label
 
         Public Sub New()
             Dim i As Integer
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MaximizeBox = False
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
-            Me.KeyPreview = True
-            Me.ClientSize = New Size(420, 440)
+            subInitDialog(Me, 420, 440)
             Me.Height = C_Height
 
-            mlvw = New ListView
-            With mlvw
-                .Dock = DockStyle.Fill
-                .View = View.Details
-                .FullRowSelect = True
-                .GridLines = True
-                .MultiSelect = False
-                .HideSelection = False
-                .Columns.Add("コード", 110, HorizontalAlignment.Right)
-                .Columns.Add("名称", 280)
-            End With
-            Me.Controls.Add(mlvw)
+            mlvw = fncNewList(Me)
+            mlvw.Columns.Add("コード", 110, HorizontalAlignment.Right)
+            mlvw.Columns.Add("名称", 280)
 
             '-- 条件行（条件2を下に置くため逆順に追加）
             For i = 1 To 0 Step -1
@@ -96,15 +79,6 @@ Namespace Global.clsMasterGet
                 AddHandler mtxtTo(i).KeyDown, AddressOf txtCond_KeyDown
                 Me.Controls.Add(mpnlCond(i))
             Next
-
-            mlblGuide = New Label
-            With mlblGuide
-                .Dock = DockStyle.Bottom
-                .Height = 22
-                .TextAlign = ContentAlignment.MiddleLeft
-                .Text = " Enter・ダブルクリック:選択  Esc:中止"
-            End With
-            Me.Controls.Add(mlblGuide)
             mlvw.BringToFront()
         End Sub
 
@@ -152,6 +126,7 @@ Namespace Global.clsMasterGet
         Private Sub subList_Disp()
             Dim strTable As String = fncTableName()
             Dim strSQL As String
+            Dim dtb As DataTable
             Dim i As Integer
 
             mlvw.Items.Clear()
@@ -162,27 +137,18 @@ Namespace Global.clsMasterGet
             Next
             strSQL &= " ORDER BY CD"
             Try
-                Using cmd As New Npgsql.NpgsqlCommand(strSQL, gobjCommDB.mcnnMate)
-                    cmd.Parameters.AddWithValue("KAISYA", mintInKaisya)
-                    For i = 0 To 1
-                        cmd.Parameters.AddWithValue("FROM" & i, fncCheck_CLng(mtxtFrom(i).Text))
-                        cmd.Parameters.AddWithValue("TO" & i, fncCheck_CLng(mtxtTo(i).Text))
-                    Next
-                    Using rdr As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
-                        mlvw.BeginUpdate()
-                        While rdr.Read()
-                            mlvw.Items.Add(New ListViewItem(New String() {rdr("CD").ToString, rdr("NM").ToString}))
-                        End While
-                        mlvw.EndUpdate()
-                    End Using
-                End Using
+                dtb = fncSelect(strSQL, "KAISYA", mintInKaisya,
+                                "FROM0", fncCheck_CLng(mtxtFrom(0).Text), "TO0", fncCheck_CLng(mtxtTo(0).Text),
+                                "FROM1", fncCheck_CLng(mtxtFrom(1).Text), "TO1", fncCheck_CLng(mtxtTo(1).Text))
+                mlvw.BeginUpdate()
+                For Each row As DataRow In dtb.Rows
+                    mlvw.Items.Add(New ListViewItem(New String() {row("CD").ToString, row("NM").ToString}))
+                Next
+                mlvw.EndUpdate()
             Catch ex As Exception
                 MessageBox.Show("マスタの読込エラー" & vbCrLf & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
-            If mlvw.Items.Count > 0 Then
-                mlvw.Items(0).Selected = True
-                mlvw.Items(0).Focused = True
-            End If
+            subSelectTop(mlvw)
         End Sub
 
         ''' <summary>条件の Enter：読み直して一覧へ</summary>

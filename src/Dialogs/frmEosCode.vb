@@ -13,36 +13,14 @@ Public Class frmEosCode
     Private WithEvents mlvw As ListView
 
     Public Sub New()
-        Dim lblGuide As New Label
-
-        Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+        subInitDialog(Me, 520, 260)
         Me.Text = "ＥＯＳコード検索"
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.KeyPreview = True
-        Me.ClientSize = New Size(520, 260)
-
-        mlvw = New ListView
-        With mlvw
-            .Dock = DockStyle.Fill
-            .View = View.Details
-            .FullRowSelect = True
-            .GridLines = True
-            .MultiSelect = False
-            .HideSelection = False
-            .Columns.Add("商品コード", 150, HorizontalAlignment.Right)
-            .Columns.Add("商品名", 250)
-            .Columns.Add("店舗", 60, HorizontalAlignment.Right)
+        mlvw = fncNewList(Me)
+        With mlvw.Columns
+            .Add("商品コード", 150, HorizontalAlignment.Right)
+            .Add("商品名", 250)
+            .Add("店舗", 60, HorizontalAlignment.Right)
         End With
-        lblGuide.Dock = DockStyle.Bottom
-        lblGuide.Height = 22
-        lblGuide.TextAlign = ContentAlignment.MiddleLeft
-        lblGuide.Text = " Enter・ダブルクリック:選択  Esc:中止"
-        Me.Controls.Add(mlvw)
-        Me.Controls.Add(lblGuide)
     End Sub
 
     ''' <summary>
@@ -60,15 +38,7 @@ Public Class frmEosCode
                  " ORDER BY CD, TENPO DESC"
         gstrJan = ""
         Me.Text = "ＥＯＳコード検索  " & lngEOS.ToString
-        mdtbJAN = New DataTable
-        Using cmd As New Npgsql.NpgsqlCommand(strSQL, gobjCommDB.mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", gintIni会社)
-            cmd.Parameters.AddWithValue("TENPO", intTENPO)
-            cmd.Parameters.AddWithValue("EOS", lngEOS)
-            Using da As New Npgsql.NpgsqlDataAdapter(cmd)
-                da.Fill(mdtbJAN)
-            End Using
-        End Using
+        mdtbJAN = fncSelect(strSQL, "KAISYA", gintIni会社, "TENPO", intTENPO, "EOS", lngEOS)
         If mdtbJAN.Rows.Count = 1 Then gstrJan = mdtbJAN.Rows(0).Item("CD").ToString
         Return mdtbJAN.Rows.Count
     End Function
@@ -80,10 +50,7 @@ Public Class frmEosCode
                 mlvw.Items.Add(New ListViewItem(New String() {row("CD").ToString, row("NM").ToString, row("TENPO").ToString}))
             Next
         End If
-        If mlvw.Items.Count > 0 Then
-            mlvw.Items(0).Selected = True
-            mlvw.Items(0).Focused = True
-        End If
+        subSelectTop(mlvw)
         Me.ActiveControl = mlvw
     End Sub
 

@@ -19,15 +19,8 @@ Namespace Global.FrmPassWard
         Public Sub New()
             Dim lbl As New Label
 
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            subInitDialog(Me, 330, 110)
             Me.Text = "パスワード入力"
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MaximizeBox = False
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
-            Me.KeyPreview = True
-            Me.ClientSize = New Size(330, 110)
 
             lbl.Text = "パスワード"
             lbl.Location = New Point(16, 22)

@@ -33,17 +33,14 @@ Namespace Global.frmSYOHN_SELECT
         Public Sub New()
             Dim lbl As New Label
             Dim pnl As New Panel
-            Dim lblGuide As New Label
 
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            subInitDialog(Me, 620, 440)
             Me.Text = "商品検索"
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MaximizeBox = False
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
-            Me.KeyPreview = True
-            Me.ClientSize = New Size(620, 440)
+
+            mlvw = fncNewList(Me, " 入力で絞込み（空欄で Enter:全件）  Enter・ダブルクリック:選択  Esc:中止")
+            mlvw.Columns.Add("商品コード", 150, HorizontalAlignment.Right)
+            mlvw.Columns.Add("商品名", 300)
+            mlvw.Columns.Add("売価", 120, HorizontalAlignment.Right)
 
             pnl.Dock = DockStyle.Top
             pnl.Height = 30
@@ -55,27 +52,7 @@ Namespace Global.frmSYOHN_SELECT
             mtxt検索.Size = New Size(300, 22)
             mtxt検索.MaxLength = 60
             pnl.Controls.AddRange(New Control() {lbl, mtxt検索})
-
-            mlvw = New ListView
-            With mlvw
-                .Dock = DockStyle.Fill
-                .View = View.Details
-                .FullRowSelect = True
-                .GridLines = True
-                .HideSelection = False
-                .Columns.Add("商品コード", 150, HorizontalAlignment.Right)
-                .Columns.Add("商品名", 300)
-                .Columns.Add("売価", 120, HorizontalAlignment.Right)
-            End With
-
-            lblGuide.Dock = DockStyle.Bottom
-            lblGuide.Height = 22
-            lblGuide.TextAlign = ContentAlignment.MiddleLeft
-            lblGuide.Text = " 入力で絞込み（空欄で Enter:全件）  Enter・ダブルクリック:選択  Esc:中止"
-
-            Me.Controls.Add(mlvw)
             Me.Controls.Add(pnl)
-            Me.Controls.Add(lblGuide)
         End Sub
 
         Private Sub mFrmSYOHN_SELECT_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
@@ -107,25 +84,15 @@ Namespace Global.frmSYOHN_SELECT
             mlvw.BeginUpdate()
             mlvw.Items.Clear()
             Try
-                Using cmd As New Npgsql.NpgsqlCommand(strSQL, CommDB.mcnnMate)
-                    cmd.Parameters.AddWithValue("KAISYA", mintInKaisya)
-                    cmd.Parameters.AddWithValue("TENPO", mintInTENPO)
-                    cmd.Parameters.AddWithValue("CODE", strKey & "%")
-                    cmd.Parameters.AddWithValue("NAME", "%" & strKey & "%")
-                    Using rdr As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
-                        While rdr.Read()
-                            mlvw.Items.Add(New ListViewItem(New String() {rdr("CD").ToString, rdr("NM").ToString, Format(rdr("BAIKA"), "#,##0")}))
-                        End While
-                    End Using
-                End Using
+                For Each row As DataRow In fncSelectCnn(CommDB.mcnnMate, strSQL, "KAISYA", mintInKaisya, "TENPO", mintInTENPO,
+                                                        "CODE", strKey & "%", "NAME", "%" & strKey & "%").Rows
+                    mlvw.Items.Add(New ListViewItem(New String() {row("CD").ToString, row("NM").ToString, Format(row("BAIKA"), "#,##0")}))
+                Next
             Catch ex As Exception
                 MessageBox.Show("商品の読込エラー" & vbCrLf & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
             mlvw.EndUpdate()
-            If mlvw.Items.Count > 0 Then
-                mlvw.Items(0).Selected = True
-                mlvw.Items(0).Focused = True
-            End If
+            subSelectTop(mlvw)
             mbln検索済 = True
         End Sub
 
