@@ -66,7 +66,10 @@ Public Class RuleTests
                 Assert.Equal("JAN", .mrsMEISAI.ActiveCellKey)
             Next
             Assert.Equal("*", .mrsMEISAI.RowHeaders(0, 0, 0).Caption)
-            subLine(.mrsMEISAI, "4900000000028", "2")
+            subInput(.mrsMEISAI, "4900000000028")
+            Assert.Equal("KOSU", .mrsMEISAI.ActiveCellKey)
+            Assert.Equal("タオル", .mrsMEISAI(0, "JAN_NM").Text)
+            subInput(.mrsMEISAI, "2", Nothing, Nothing)
             Assert.Equal("1", .mrsMEISAI.RowHeaders(0, 0, 0).Caption)
             Assert.Equal("*", .mrsMEISAI.RowHeaders(1, 0, 0).Caption)
             Assert.Equal(1, .mrsMEISAI.ActiveMRowIndex)
