@@ -132,7 +132,8 @@ Namespace Global.clsIDOT
                 End If
                 If bln登録 Then
                     Dim intGYO As Integer = 0
-                    Dim strCol() As String = Split(C_明細列, ",")
+                    Dim fldCol() As Reflection.FieldInfo = Array.ConvertAll(Split(C_明細列, ","), _
+                        Function(strName) Array.Find(GetType(Data_M).GetFields, Function(f) f.Name.Substring(3) = strName))
                     Dim strSQL As String = "INSERT INTO IDOTZ (KAISYA,SEQ,GYO,S_DATE,TENPO,ATEN,KUBN,DDATE,DENP,TNMTNO,PGMID," & C_明細列 & _
                         ") VALUES (@KAISYA,@SEQ,@GYO,@S_DATE,@TENPO,@ATEN,@KUBN,@DDATE,@DENP,@TNMTNO,@PGMID,@" & Replace(C_明細列, ",", ",@") & ")"
                     For i As Integer = 1 To mintM_udt_Max
@@ -142,9 +143,8 @@ Namespace Global.clsIDOT
                         With mudtKey
                             Dim cmd As Npgsql.NpgsqlCommand = fncCommand(strSQL, trn, "KAISYA", .intKAISYA, "SEQ", .intSEQ, "GYO", intGYO, "S_DATE", .intS_DATE, _
                                 "TENPO", .intTENPO, "ATEN", .intATEN, "KUBN", .intKUBN, "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", If(mstrPGMID, ""))
-                            For Each strName As String In strCol
-                                Dim fld As Reflection.FieldInfo = Array.Find(GetType(Data_M).GetFields, Function(f) f.Name.Substring(3) = strName)
-                                cmd.Parameters.AddWithValue(strName, If(fld.GetValue(mudtM(i)), ""))
+                            For Each fld As Reflection.FieldInfo In fldCol
+                                cmd.Parameters.AddWithValue(fld.Name.Substring(3), If(fld.GetValue(mudtM(i)), ""))
                             Next
                             cmd.ExecuteNonQuery()
                         End With

@@ -151,8 +151,6 @@ Module modMT0404
             gobj共通JAN = New cls共通JAN
             mobjDENP_Get = New FrmDENP_GET
             mFrmMCalender = New FrmMCalender
-            ReDim gudtMeisai(6 - 1)
-            ReDim gudtIniValue(6 - 1)
 
             If gobjCommDB.mcnnMate.State = ConnectionState.Closed Then gobjCommDB.mcnnMate.Open()
             subMF_Index_Get_SName(Nothing)
@@ -193,9 +191,17 @@ Module modMT0404
 
     ''' <summary>SELECT を実行する　objPrm：パラメータ名, 値 の並び</summary>
     Public Function fncSelect(ByVal strSQL As String, ByVal ParamArray objPrm() As Object) As DataTable
+        Return fncSelectCnn(gobjCommDB.mcnnMate, strSQL, objPrm)
+    End Function
+
+    ''' <summary>fncSelect と同じ（接続は呼出し元から渡されたもの）</summary>
+    Public Function fncSelectCnn(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objPrm() As Object) As DataTable
         Dim dtb As New DataTable
-        Using da As New Npgsql.NpgsqlDataAdapter(fncCommand(strSQL, Nothing, objPrm))
-            da.Fill(dtb)
+        Using cmd As Npgsql.NpgsqlCommand = fncCommand(strSQL, Nothing, objPrm)
+            cmd.Connection = cnn
+            Using da As New Npgsql.NpgsqlDataAdapter(cmd)
+                da.Fill(dtb)
+            End Using
         End Using
         Return dtb
     End Function

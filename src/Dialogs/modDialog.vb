@@ -1,7 +1,7 @@
 Option Explicit On
 
 ''' <summary>
-''' ダイアログ共通（画面の設定・一覧・読込）
+''' ダイアログ共通（画面の設定・一覧）
 ''' </summary>
 Module modDialog
 
@@ -50,17 +50,5 @@ Module modDialog
         lvw.Items(0).Selected = True
         lvw.Items(0).Focused = True
     End Sub
-
-    ''' <summary>fncSelect と同じ（接続は呼出し元から渡されたもの）</summary>
-    Public Function fncSelectCnn(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ByVal ParamArray objPrm() As Object) As DataTable
-        Dim dtb As New DataTable
-        Using cmd As Npgsql.NpgsqlCommand = fncCommand(strSQL, Nothing, objPrm)
-            cmd.Connection = cnn
-            Using da As New Npgsql.NpgsqlDataAdapter(cmd)
-                da.Fill(dtb)
-            End Using
-        End Using
-        Return dtb
-    End Function
 
 End Module
