@@ -18,10 +18,10 @@ Public Class mclsCommDB
         Public XmlSuperPassWord As String = "0"
         Public XmlCSV_WRITE_PATHLast As String = ""
         Public XmlSYS_TYPE As String = "0"
-        Public XmlDB_HOST As String = "127.0.0.1"
-        Public XmlDB_PORT As String = "54304"
-        Public XmlDB_NAME As String = "mt0404"
-        Public XmlDB_USER As String = "mt0404"
+        Public XmlDB_HOST As String = ""
+        Public XmlDB_PORT As String = ""
+        Public XmlDB_NAME As String = ""
+        Public XmlDB_USER As String = ""
         Public XmlDB_PASSWORD As String = ""
     End Class
 
