@@ -492,8 +492,10 @@ Partial Public Class frmMT0404
             Case 15
             Case 16
             Case F設定      ' 運用設定
-                Dim frm As New frmMT0404_設定
-                If frm.ShowDialog() = Windows.Forms.DialogResult.Yes Then subSaveMyXML()
+                Using frm As New frmMT0404_設定
+                    If frm.ShowDialog() = Windows.Forms.DialogResult.Yes Then subSaveMyXML()
+                End Using
+                CntFP.cntsubFP_Disp(1)
         End Select
     End Sub
     Private Sub subSaveMyXML()
