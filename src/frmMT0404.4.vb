@@ -33,7 +33,8 @@ Partial Public Class frmMT0404
         ' in the same order as the table rows.
         txtTenpo.Text = gdtbTENPO.Rows(cboTenpo.SelectedIndex).Item("CD").ToString
         lblTenpoNM.Text = gdtbTENPO.Rows(cboTenpo.SelectedIndex).Item("NM").ToString
-        cboTenpo.Width -= lblTenpoNM.Width
+        ' 一覧から選んだ時は、一覧を閉じた時（DropDownClosed）に幅を戻してフォーカスを移す
+        If cboTenpo.DroppedDown Then Exit Sub
 
         'カーソルを入力欄の項目項目数Minus1行へ移動する
         With txtTanto
@@ -80,7 +81,8 @@ Partial Public Class frmMT0404
         ' in the same order as the table rows.
         txtTanto.Text = gdtbTANTO.Rows(cboTanto.SelectedIndex).Item("CD").ToString
         lblTantoNM.Text = gdtbTANTO.Rows(cboTanto.SelectedIndex).Item("NM").ToString
-        cboTanto.Width -= lblTantoNM.Width
+        ' 一覧から選んだ時は、一覧を閉じた時（DropDownClosed）に幅を戻してフォーカスを移す
+        If cboTanto.DroppedDown Then Exit Sub
 
         'カーソルを入力欄の項目項目数Minus1行へ移動する
         With txtBiko

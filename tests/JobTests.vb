@@ -131,10 +131,19 @@ Public Class JobTests
             Assert.Equal("2", .txtTenpo.Text)
             Assert.Equal("駅前店", .lblTenpoNM.Text)
             Assert.Equal(2, .cboTanto.Items.Count)
-            .cboTenpo.SelectedIndex = 0
-            subRaise(.cboTenpo, "OnSelectionChangeCommitted", EventArgs.Empty)
-            Assert.Equal("1", .txtTenpo.Text)
-            Assert.Equal("本店", .lblTenpoNM.Text)
+            ' コンボで2回ずつ選ぶ（開く → 選ぶ → 閉じる）：コンボは元の位置・幅のまま
+            Dim rect() As Rectangle = {.cboTenpo.Bounds, .cboTanto.Bounds}
+            For Each i As Integer In {1, 0}
+                For Each cbo As ComboBox In {.cboTenpo, .cboTanto}
+                    cbo.DroppedDown = True
+                    cbo.SelectedIndex = i
+                    subRaise(cbo, "OnSelectionChangeCommitted", EventArgs.Empty)
+                    cbo.DroppedDown = False
+                Next
+                Assert.Equal({CStr(i + 1), CStr(i + 1)}, {.txtTenpo.Text, .txtTanto.Text})
+            Next
+            Assert.Equal({"本店", "山田太郎"}, {.lblTenpoNM.Text, .lblTantoNM.Text})
+            Assert.Equal(rect, {.cboTenpo.Bounds, .cboTanto.Bounds})
         End With
     End Sub
 

@@ -7,12 +7,12 @@ Module modDialog
 
     Public Const C_一覧案内 As String = " Enter・ダブルクリック:選択  Esc:中止"
 
-    ''' <summary>ダイアログの共通設定（フォント・固定枠・親の中央・キー先取り）と大きさ</summary>
+    ''' <summary>ダイアログの共通設定（フォント・固定枠・画面の中央・キー先取り）と大きさ</summary>
     Public Sub subInitDialog(ByVal frm As Form, ByVal intW As Integer, ByVal intH As Integer)
         With frm
             .Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
             .FormBorderStyle = FormBorderStyle.FixedDialog
-            .StartPosition = FormStartPosition.CenterParent
+            .StartPosition = FormStartPosition.CenterScreen
             .MaximizeBox = False
             .MinimizeBox = False
             .ShowInTaskbar = False
