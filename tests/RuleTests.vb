@@ -79,6 +79,24 @@ Public Class RuleTests
         End With
     End Sub
 
+    <Fact> Public Sub 数値セルは数値の書き始めだけ入り_符号だけは値なし()
+        mfrm = fncStart()
+        With mfrm
+            subKey(.txtDenp, Keys.Enter)
+            subType(.mrs1Line, "-")
+            subKey(.mrs1Line, Keys.Add, Keys.End)
+            Assert.Equal("0", .mrs1Line.ActiveCell.Text)
+            .mrs1Line.ActiveCell.Text = ""
+            subType(.mrs1Line, "49000000000119")
+            subKey(.mrs1Line, Keys.Enter)
+            Assert.Equal("ギフトセット", .mrs1Line(0, "JAN_NM").Text)
+            subType(.mrs1Line, "-")
+            subKey(.mrs1Line, Keys.Enter)
+            Assert.Equal("0", .mrs1Line(0, "KOSU").Text)
+        End With
+        Assert.Empty(glstMsg)
+    End Sub
+
     <Fact> Public Sub 新規で既にある伝票番号と_変更で無い伝票とパスワード違い()
         mfrm = fncStart()
         subNewSlip(mfrm)

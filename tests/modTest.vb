@@ -60,6 +60,14 @@ Module modTest
         Next
     End Sub
 
+    ''' <summary>文字を打つ（キーボードと同じく WM_CHAR を入力中のセルへ）</summary>
+    Public Sub subType(ByVal mrs As GrapeCity.Win.ElTabelle.MultiRowSheet, ByVal strText As String)
+        Dim ed As TextBox = mrs.Controls.OfType(Of TextBox).First
+        For Each ch As Char In strText
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ed, New Object() {Message.Create(ed.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+        Next
+    End Sub
+
     ''' <summary>シートの入力中のセルに書いて Enter（Nothing はそのまま Enter）</summary>
     Public Sub subInput(ByVal mrs As GrapeCity.Win.ElTabelle.MultiRowSheet, ByVal ParamArray strText() As String)
         For Each str As String In strText

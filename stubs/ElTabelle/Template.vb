@@ -203,7 +203,7 @@ Namespace GrapeCity.Win.ElTabelle
         End Property
     End Class
 
-    ''' <summary>行のセル。アクティブセルの Text は入力中の文字（数値セルは空なら "0"）</summary>
+    ''' <summary>行のセル。アクティブセルの Text は入力中の文字（数値セルは空か符号・小数点だけなら "0"）</summary>
     Public Class Cell
         Friend ReadOnly T As TemplateCell
         Friend ReadOnly Owner As MRow
@@ -236,7 +236,7 @@ Namespace GrapeCity.Win.ElTabelle
         Public Property Text As String
             Get
                 Dim str As String = If(mSheet.ActiveCell Is Me, mSheet.EditorText, T.FormatValue(mobjValue, False))
-                If T.Kind = "N" AndAlso str.Trim = "" Then Return "0"
+                If T.Kind = "N" AndAlso str.Trim("-"c, "."c, " "c) = "" Then Return "0"
                 Return str
             End Get
             Set(ByVal value As String)
@@ -253,7 +253,7 @@ Namespace GrapeCity.Win.ElTabelle
             Select Case T.Kind
                 Case "N"
                     strText = strText.Trim
-                    mobjValue = If(strText = "", Nothing, If(IsNumeric(strText), CObj(CDec(strText)), strText))
+                    mobjValue = If(strText.Trim("-"c, "."c) = "", Nothing, If(IsNumeric(strText), CObj(CDec(strText)), strText))
                 Case "T"
                     mobjValue = strText
             End Select
