@@ -8,6 +8,7 @@ Public Class JobTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
+        Assert.DoesNotContain(glstMsg, Function(str) str.StartsWith("（応答なし）"))
     End Sub
 
     <Fact> Public Sub J1_起動するとヘッダーとファンクションと新規モード()

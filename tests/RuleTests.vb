@@ -10,6 +10,7 @@ Public Class RuleTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
+        Assert.DoesNotContain(glstMsg, Function(str) str.StartsWith("（応答なし）"))
     End Sub
 
     <Fact> Public Sub Fキーは有効な時だけ_F12は伝票開始前は何もしない()
@@ -44,6 +45,7 @@ Public Class RuleTests
         Dim btn As Button = fncFind(Of Button)(mfrm.CntFP, "F3" & vbCrLf & "中止")
         Dim mi As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         mi.Invoke(btn, New Object() {Message.Create(btn.Handle, &H201, IntPtr.Zero, IntPtr.Zero)})
+        Assert.False(NnsTextBox.NnsTextBox.NnsExitCheckSh)
         Dim e2 As New CancelEventArgs
         subRaise(mfrm.txtSDate, "OnValidating", e2)
         btn.PerformClick()
@@ -76,6 +78,28 @@ Public Class RuleTests
             Assert.Equal("600", .mrsMEISAI(0, "DKEI").Text)
             Assert.Equal("400", .lblTDkei.Text)
             Assert.Equal("500", .lblTUkei.Text)
+        End With
+    End Sub
+
+    <Fact> Public Sub 同じ番号の伝票が二つあれば_変更のEnterはF11検索を促し_F11で一つを選ぶ()
+        mfrm = fncStart()
+        With mfrm
+            subNewSlip(mfrm)
+            .txtDDate.Text = "2026/12/01"
+            .txtDenp.Text = "1001"
+            subNewSlip(mfrm)
+            Assert.Equal("2", fncDB("SELECT COUNT(DISTINCT DDATE) FROM IDOTZ WHERE DENP = 1001"))
+            subAnswer(fncPassWord("9999"), fncResult(DialogResult.OK))
+            subKey(mfrm, Keys.F7)
+            .txtDenp.Text = "1001"
+            subKey(.txtDenp, Keys.Enter)
+            Assert.Equal("この組替伝票は複数あります。  F11 検索 で選択して下さい。" & vbCrLf & "処理を中止します", glstMsg.Last)
+            Assert.Equal(0, .mrs1Line.MaxMRows)
+            subAnswer(fncPick(Nothing))
+            subKey(mfrm, Keys.F11)
+            Assert.Equal("1001", .txtDenp.Text)
+            Assert.Equal("4900000000011", .mrs1Line(0, "JAN").Text)
+            Assert.Contains(.txtDDate.Text, {"2026/12/01", Format(Today, "yyyy/MM/dd")})
         End With
     End Sub
 

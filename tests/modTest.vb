@@ -27,6 +27,7 @@ Module modTest
         mqueAnswer.Clear()
         mlstAnswered.Clear()
         glstMsg.Clear()
+        mtimAnswer.Start()
     End Sub
 
     ''' <summary>Sub Main と同じく frmMT0404 を作って表示する</summary>
@@ -130,7 +131,6 @@ Module modTest
         For Each act As Action(Of Form) In acts
             mqueAnswer.Enqueue(act)
         Next
-        mtimAnswer.Start()
     End Sub
 
     Public Function fncResult(ByVal res As DialogResult) As Action(Of Form)
