@@ -2,14 +2,7 @@
 ''' 業務ごとのテスト（J1～J16）：Sub Main と同じく frmMT0404 を起動し、画面の操作の経路で動かす
 ''' </summary>
 Public Class JobTests
-    Implements IDisposable
-
-    Private mfrm As frmMT0404
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
-        Assert.DoesNotContain(glstMsg, Function(str) str.StartsWith("（応答なし）"))
-    End Sub
+    Inherits FormTest
 
     <Fact> Public Sub J1_起動するとヘッダーとファンクションと新規モード()
         mfrm = fncStart()

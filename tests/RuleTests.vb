@@ -4,14 +4,7 @@ Imports System.ComponentModel
 ''' 業務の前提となる規則・分岐・エラーの経路
 ''' </summary>
 Public Class RuleTests
-    Implements IDisposable
-
-    Private mfrm As frmMT0404
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
-        Assert.DoesNotContain(glstMsg, Function(str) str.StartsWith("（応答なし）"))
-    End Sub
+    Inherits FormTest
 
     <Fact> Public Sub Fキーは有効な時だけ_F12は伝票開始前は何もしない()
         mfrm = fncStart()

@@ -155,3 +155,15 @@ Module modTest
         mqueAnswer.Dequeue()(frm)
     End Sub
 End Module
+
+''' <summary>frmMT0404 を使うテストの共通：終わりに画面を閉じ、応答を用意しなかったモーダル画面があれば失敗</summary>
+Public MustInherit Class FormTest
+    Implements IDisposable
+
+    Protected mfrm As frmMT0404
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mfrm IsNot Nothing AndAlso Not mfrm.IsDisposed Then mfrm.Dispose()
+        Assert.DoesNotContain(glstMsg, Function(str) str.StartsWith("（応答なし）"))
+    End Sub
+End Class
