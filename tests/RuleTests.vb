@@ -96,22 +96,31 @@ Public Class RuleTests
         End With
     End Sub
 
-    <Fact> Public Sub 数値セルは数値の書き始めだけ入り_符号だけは値なし()
+    <Fact> Public Sub 数値セルは数値の書き始めとセルの桁数だけ入り_符号だけは値なし()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
             subType(.mrs1Line, "-")
             subKey(.mrs1Line, Keys.Add, Keys.End)
             Assert.Equal("0", .mrs1Line.ActiveCell.Text)
-            .mrs1Line.ActiveCell.Text = ""
-            subType(.mrs1Line, "49000000000119")
-            subKey(.mrs1Line, Keys.Enter)
-            Assert.Equal("ギフトセット", .mrs1Line(0, "JAN_NM").Text)
-            subType(.mrs1Line, "-")
-            subKey(.mrs1Line, Keys.Enter)
-            Assert.Equal("0", .mrs1Line(0, "KOSU").Text)
+            ' 部門は9桁まで（上段・下段とも）
+            For Each mrs As GrapeCity.Win.ElTabelle.MultiRowSheet In {.mrs1Line, .mrsMEISAI}
+                subInput(mrs, "0")
+                subType(mrs, "1234567890123")
+                subAnswer(fncResult(DialogResult.OK))
+                subKey(mrs, Keys.Enter)
+                Assert.Equal("123456789", mrs.ActiveCell.Text)
+                Assert.Equal("部門 未登録", glstMsg.Last)
+                subInput(mrs, "10", "1", "500", "800")
+            Next
+            subType(.mrsMEISAI, "49000000000119")
+            subKey(.mrsMEISAI, Keys.Enter)
+            Assert.Equal("ギフトセット", .mrsMEISAI(1, "JAN_NM").Text)
+            subType(.mrsMEISAI, "-")
+            subKey(.mrsMEISAI, Keys.Enter)
+            Assert.Equal("0", .mrsMEISAI(1, "KOSU").Text)
         End With
-        Assert.Empty(glstMsg)
+        Assert.Equal(2, glstMsg.Count)
     End Sub
 
     <Fact> Public Sub 新規で既にある伝票番号と_変更で無い伝票とパスワード違い()

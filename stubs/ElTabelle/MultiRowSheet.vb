@@ -564,10 +564,10 @@ Namespace GrapeCity.Win.ElTabelle
             If Not e.Handled Then MyBase.OnKeyDown(e)
         End Sub
 
-        ' 数値セルは数値の書き始めになる文字だけ（符号は先頭、小数点は1つ、整数部は13桁まで。桁区切りは数えない）
+        ' 数値セルは数値の書き始めになる文字だけ（符号は先頭、小数点は1つ、整数部はセルの桁数まで。桁区切りは数えない）
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If mSheet.ActiveCell IsNot Nothing AndAlso mSheet.ActiveCell.T.Kind = "N" AndAlso Not Char.IsControl(e.KeyChar) AndAlso
-               Not System.Text.RegularExpressions.Regex.IsMatch(Text.Remove(SelectionStart, SelectionLength).Insert(SelectionStart, e.KeyChar).Replace(",", ""), "^-?\d{0,13}(\.\d*)?$") Then
+               Not System.Text.RegularExpressions.Regex.IsMatch(Text.Remove(SelectionStart, SelectionLength).Insert(SelectionStart, e.KeyChar).Replace(",", ""), "^-?\d{0," & mSheet.ActiveCell.T.Digits & "}(\.\d*)?$") Then
                 e.Handled = True
             End If
             MyBase.OnKeyPress(e)

@@ -101,8 +101,8 @@ Namespace GrapeCity.Win.ElTabelle
                     RowHeaderWidth = CInt(strLine.Substring(10))
                 ElseIf strLine <> "" Then
                     Dim a() As String = strLine.Split({","c}, 7)
-                    List.Add(New TemplateCell With {.Col = CInt(a(0)), .Row = CInt(a(1)), .Key = a(2), .Kind = a(3),
-                             .Width = CInt(a(4)), .CanActivate = (a(5) = "1"), .Caption = a(6)})
+                    List.Add(New TemplateCell With {.Col = CInt(a(0)), .Row = CInt(a(1)), .Key = a(2), .Kind = a(3).Substring(0, 1),
+                             .Digits = If(a(3).Length > 1, CInt(a(3).Substring(1)), 13), .Width = CInt(a(4)), .CanActivate = (a(5) = "1"), .Caption = a(6)})
                 End If
             Next
             ' 行ごとに列番号順で左から並べる
@@ -134,7 +134,7 @@ Namespace GrapeCity.Win.ElTabelle
 
     ''' <summary>テンプレートのセル。列ヘッダ（ColumnHeaders(列, 行)）も兼ねる</summary>
     Public Class TemplateCell
-        Friend Col, Row, X, Width As Integer
+        Friend Col, Row, X, Width, Digits As Integer
         Friend Key, Kind As String
         Friend Sheet As MultiRowSheet
         Private mstrCaption As String
