@@ -66,7 +66,7 @@ Namespace GrapeCity.Win.ElTabelle
 
     ''' <summary>
     ''' レイアウトの文字表現（resx の値）。1行目「RowHeader=幅」、以降1セル1行で
-    ''' 「列,行,キー,種類,幅,入力可,見出し」（種類 N:数値 T:文字 C:チェック、入力可 1/0、キーが空なら空き枠）。
+    ''' 「列,行,キー,種類,幅,入力可,見出し」（種類 N:数値（続く数は整数部の桁数、無ければ13） T:文字 C:チェック、入力可 1/0、キーが空なら空き枠）。
     ''' </summary>
     <TypeConverter(GetType(TemplateDataConverter))>
     Public Class TemplateData
