@@ -708,6 +708,8 @@ Partial Public Class frmMT0404
         CntFP.cntsubFP_Disp(5)
         CntFP.Refresh()
         If fncMake振替Data(genmMode) < 0 Then
+            Me.Cursor = Cursors.Default
+            Return False
         End If
 
         With gobjIDOTZ

@@ -421,6 +421,7 @@ Partial Public Class frmMT0404
                         mrsMEISAI.ActiveCellKey = "KOSU"
                         e.Handled = True    ' イベントをキャンセル
                     End If
+                    frmSYOHN_SELECT.Dispose()
                 End If
                 If mrsMEISAI.ActiveCellKey = "BUMON" Then
                     Dim intOut As Integer
@@ -509,6 +510,7 @@ Partial Public Class frmMT0404
                 mrsMEISAI.ActiveCell.Text = frmSYOHN_SELECT.mudtOutSYOHN(0).lngCD.ToString
                 mrsMEISAI.ActiveCellKey = "KOSU"
             End If
+            frmSYOHN_SELECT.Dispose()
         End If
 
         Dim k As Integer
@@ -809,6 +811,7 @@ Partial Public Class frmMT0404
             Case Else
                 strReturn = gstrMsg税区分不正
         End Select
+        If strReturn <> "" Then Return strReturn
 
         '--- INI単価セット
         gudtIniValue(intMRow + C_OFSET).decDKIN = gobjSYOHN.mudtSYOHN(0).mdecDKIN          ' 原単価

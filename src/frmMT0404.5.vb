@@ -596,6 +596,7 @@ Partial Public Class frmMT0404
                             e.Handled = True
 
                         End If
+                        frmSyohnSelect.Dispose()
 
                     End If
 
@@ -700,6 +701,7 @@ Partial Public Class frmMT0404
                 mrs1Line.ActiveCell.Text = frmSyohnSelect.mudtOutSYOHN(0).lngCD.ToString()
                 mrs1Line.ActiveCellKey = "KOSU"
             End If
+            frmSyohnSelect.Dispose()
         End If
 
         Dim intKC As Integer

@@ -177,6 +177,10 @@ Partial Public Class frmMT0404
 			Case Else
 				strMsg = gstrMsg税区分不正
 		End Select
+		If strMsg <> "" Then
+			fncCell_JAN_1Line = strMsg
+			Exit Function
+		End If
 		' Master prices are remembered so that re-entering the same price restores the master's
 		' tax-inclusive value.
 		gudtIniValue(intMRow + 1).decDKIN = gobjSYOHN.mudtSYOHN(0).mdecDKIN

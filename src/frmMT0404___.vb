@@ -194,6 +194,8 @@ Public Class frmMT0404_設定
             ' it, so the last such row stays checked.
             If 0 < gudt項目Data(i).intFocus Then
                 mrbn(i + 3).Checked = True
+            Else
+                mrbn(i + 3).Checked = False
             End If
 
         Next i

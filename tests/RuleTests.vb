@@ -53,8 +53,13 @@ Public Class RuleTests
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
+            ' 部門の税区分も不正な商品は上段・下段とも入らない
+            subAnswer(fncResult(DialogResult.OK))
+            subInput(.mrs1Line, "4900000000066")
+            Assert.Equal("税区分が正しくありません", glstMsg.Last)
+            Assert.Equal("JAN", .mrs1Line.ActiveCellKey)
             subLine(.mrs1Line, "4900000000011", "1")
-            For Each str As String() In {New String() {"4999999999999", "商品 未登録"}, New String() {"4900000000059", "商品 未登録"}, New String() {"12a", "商品コードは数字で入力して下さい"}}
+            For Each str As String() In {New String() {"4999999999999", "商品 未登録"}, New String() {"4900000000059", "商品 未登録"}, New String() {"12a", "商品コードは数字で入力して下さい"}, New String() {"4900000000066", "税区分が正しくありません"}}
                 subAnswer(fncResult(DialogResult.OK))
                 subInput(.mrsMEISAI, str(0))
                 Assert.Equal(str(1), glstMsg.Last)
