@@ -1,8 +1,6 @@
 Imports System.Windows.Forms                        'Formを使用する場合
 Imports System.IO.IsolatedStorage                   'ローカル環境への書込用
 Imports System.IO                                   'ローカル環境への書込用（ファイル操作時）
-Imports GrapeCity.Win.ElTabelle.InputMan            'マルチラインの機能を使用する場合
-Imports System.Data.OracleClient                    'Oracleに接続する場合
 Imports Microsoft.VisualBasic
 Imports cntHaedPanel.cntHeadPanel
 Imports clsCommDB.mclsCommDB

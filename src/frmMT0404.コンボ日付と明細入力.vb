@@ -1,8 +1,4 @@
-Imports clsTENPO.clsTENPO
 Imports clsTANTO.clsTANTO
-Imports clsSETMF.clsSETMF
-Imports clsBUMON.clsBUMON
-Imports clsTAXMF.clsTaxMF
 
 Partial Public Class frmMT0404
     Inherits System.Windows.Forms.Form

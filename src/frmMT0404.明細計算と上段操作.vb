@@ -1,16 +1,9 @@
 Option Explicit On
 
 Imports GrapeCity.Win.ElTabelle
-Imports GrapeCity.Win.ElTabelle.Win
-Imports GrapeCity.Win.ElTabelle.Specialized
-Imports GrESFExportToWeb
-Imports GrESFReportSheet
-Imports GrapeCity.Win.BaseGrid
 
 Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices
-
-Imports System.Data.OracleClient
 
 Partial Public Class frmMT0404
     Inherits System.Windows.Forms.Form

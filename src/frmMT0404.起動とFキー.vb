@@ -3,7 +3,6 @@ Imports clsSYOHN
 Imports FrmPassWard
 Imports GrapeCity.Win.ElTabelle
 Imports GrapeCity.Win
-Imports GrapeCity.Win.MultiRow
 
 
 Partial Public Class frmMT0404
