@@ -294,12 +294,12 @@ Partial Public Class frmMT0404
             '--------------------------------------------------'
             '    Fkey設定･消灯
             '--------------------------------------------------'
-            mblnFkeyUse(1) = True
-            mblnFkeyUse(3) = True
-            mblnFkeyUse(6) = True
-            mblnFkeyUse(7) = True
-            mblnFkeyUse(8) = True
-            mblnFkeyUse(9) = False
+            mblnFkeyUse(F終了) = True
+            mblnFkeyUse(F中止) = True
+            mblnFkeyUse(F新規) = True
+            mblnFkeyUse(F変更) = True
+            mblnFkeyUse(F削除) = True
+            mblnFkeyUse(F印刷) = False
             ' Search stays off for new slips; they have no number yet and are looked up only in
             ' change or delete mode.
             If genmMode = 処理Mode.新規 Then
@@ -390,7 +390,7 @@ Partial Public Class frmMT0404
             mblnChk_Cancel = False
             NnsTextBox.NnsTextBox.NnsExitCheckSh = True
         Else
-            If intI = 1 Or intI = 3 Or intI = F担当 Then
+            If intI = F終了 Or intI = F中止 Or intI = F担当 Then
                 NnsTextBox.NnsTextBox.NnsExitCheckSh = False
                 mblnChk_Cancel = True
             End If
@@ -399,14 +399,14 @@ Partial Public Class frmMT0404
 
     Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
         Select Case e
-            Case 1  ' 終了
+            Case F終了  ' 終了
                 Me.Close()
-            Case 3  ' クリア
+            Case F中止  ' クリア
                 sub画面初期化(False)
                 CntFP.mcntFPstrMsg = ""
                 CntFP.cntsubFP_Disp(5)
                 subSetFocus_KeyControl()
-            Case 6  ' データ抽出
+            Case F新規  ' データ抽出
                 subInit_KeyControl(True)
                 genmMode = 処理Mode.新規
                 sub処理区分画面設定(genmMode)
@@ -414,7 +414,7 @@ Partial Public Class frmMT0404
                 mblnFkeyUse(F検索) = False
                 subFkey_Function()
                 subSetFocus_KeyControl()
-            Case 7  ' 変更
+            Case F変更  ' 変更
                 Dim obj As frmPassW = Nothing
 
                 If 0 < gintIni伝票変更Pass Then
@@ -431,7 +431,7 @@ Partial Public Class frmMT0404
                     subFkey_Function()
                     subSetFocus_KeyControl()
                 End If
-            Case 8  ' 削除
+            Case F削除  ' 削除
                 Dim obj As frmPassW = Nothing
 
                 If 0 < gintIni伝票削除Pass Then
@@ -449,7 +449,7 @@ Partial Public Class frmMT0404
                     subSetFocus_KeyControl()
                 End If
 
-            Case 9  ' 一覧
+            Case F印刷  ' 一覧
 
             Case F検索      ' 検索
                 '------------------------------------------------------------------------------------------------------'
@@ -556,23 +556,23 @@ Partial Public Class frmMT0404
     Private Sub sub処理区分Fkey設定(ByVal enmMode As 処理Mode)
         Select Case enmMode
             Case 処理Mode.新規
-                mblnFkeyUse(1) = False
-                mblnFkeyUse(3) = True
-                mblnFkeyUse(6) = False
-                mblnFkeyUse(7) = False
-                mblnFkeyUse(8) = False
-                mblnFkeyUse(9) = False
+                mblnFkeyUse(F終了) = False
+                mblnFkeyUse(F中止) = True
+                mblnFkeyUse(F新規) = False
+                mblnFkeyUse(F変更) = False
+                mblnFkeyUse(F削除) = False
+                mblnFkeyUse(F印刷) = False
                 mblnFkeyUse(F検索) = False
                 mblnFkeyUse(F実行) = True
                 mblnFkeyUse(F担当) = False
                 mblnFkeyUse(F設定) = False
             Case 処理Mode.変更, 処理Mode.削除
-                mblnFkeyUse(1) = False
-                mblnFkeyUse(3) = True
-                mblnFkeyUse(6) = False
-                mblnFkeyUse(7) = False
-                mblnFkeyUse(8) = False
-                mblnFkeyUse(9) = False
+                mblnFkeyUse(F終了) = False
+                mblnFkeyUse(F中止) = True
+                mblnFkeyUse(F新規) = False
+                mblnFkeyUse(F変更) = False
+                mblnFkeyUse(F削除) = False
+                mblnFkeyUse(F印刷) = False
                 mblnFkeyUse(F検索) = False
                 mblnFkeyUse(F実行) = True
                 mblnFkeyUse(F担当) = False

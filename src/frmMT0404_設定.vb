@@ -112,21 +112,21 @@ Public Class frmMT0404_設定
             Fkey(i) = CntFP.mcntFPintF_FUNC(i)
         Next i
         '----画面表示を行う
-        CntFP.cntsubFP_Disp(F終了)
+        CntFP.cntsubFP_Disp(1)
 
         'パスワード
         sub処理開始()
 
     End Sub
 
-    Private Sub FrmMT1205_設定_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmMT0404_設定_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If (e.KeyCode >= System.Windows.Forms.Keys.F1) And (e.KeyCode <= System.Windows.Forms.Keys.F12) Then
             ' F1 gives 1 and F12 gives 12, matching the F終了, F中止 and F実行 numbers.
             CntFP.cntFkey_Down_Chk(e.KeyCode - System.Windows.Forms.Keys.F1 + 1)
         End If
     End Sub
 
-    Private Sub frmMT0404_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
+    Private Sub frmMT0404_設定_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = 0 Then Exit Sub
     End Sub
 
