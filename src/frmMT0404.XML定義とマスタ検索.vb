@@ -143,9 +143,7 @@ Partial Public Class frmMT0404
                 .intKAISYA = gintIni会社
                 .intS_DATE = fncCheck_CInt(txtSDate.Text)
                 .intTENPO = fncCheck_CInt(txtTenpo.Text)
-                ' Kind key is 11 when the breakdown option is checked and 12 otherwise, reusing
-                ' the values of the function-key constants.
-                .intKUBN = IIf(rdo分解.Checked = True, F検索, F実行)
+                .intKUBN = IIf(rdo分解.Checked = True, C_区分分解, C_区分統合)
                 ' Without the full key the slip date is stored as 0, so the count covers slips
                 ' with any slip date.
                 .intDDATE = IIf(blnFullKey = True, intDDate, 0)

@@ -69,6 +69,9 @@ Partial Class frmMT0404
     Private Const F担当 As Integer = 13
     Private Const F設定 As Integer = 17
 
+    Private Const C_区分分解 As Integer = 11    '伝票区分 11:分解
+    Private Const C_区分統合 As Integer = 12    '伝票区分 12:統合
+
     Private mblnChk_Cancel As Boolean   'CancelEventのチェック
 
     Private mblnERR_On As Boolean       'エラーフラグ

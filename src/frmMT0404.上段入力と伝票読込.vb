@@ -513,9 +513,9 @@ Partial Public Class frmMT0404
 		ReDim gudtIniValue(gintReadMax + 5)
 		gobjIDOTZ.mudtM.CopyTo(gudtMeisai, 0)
 		With Me
-			' A slip kind equal to F検索 (11) is shown as a split, and the merge option is hidden.
+			' A slip kind of 分解 is shown as a split, and the merge option is hidden.
 			' Otherwise it is shown as a merge, and the split option is hidden.
-			If gobjIDOTZ.mudtKey.intKUBN = F検索 Then
+			If gobjIDOTZ.mudtKey.intKUBN = C_区分分解 Then
 				.rdo分解.Checked = True
 				.rdo統合.Visible = False
 			Else

@@ -380,12 +380,10 @@ Partial Public Class frmMT0404
             .mudtKey.intDENP = fncCheck_CInt(txtDenp.Text)
             gudtMeisai(1).strMEMO = txtBiko.Text.TrimEnd
 
-            ' The slip division becomes 11 when 分解 is selected and 12 otherwise, taken from the
-            ' F検索 and F実行 constants.
             If rdo分解.Checked Then
-                gobjIDOTZ.mudtKey.intKUBN = F検索
+                gobjIDOTZ.mudtKey.intKUBN = C_区分分解
             Else
-                gobjIDOTZ.mudtKey.intKUBN = F実行
+                gobjIDOTZ.mudtKey.intKUBN = C_区分統合
             End If
 
             For intMRow = 0 To mrsMEISAI.MaxMRows - 2
