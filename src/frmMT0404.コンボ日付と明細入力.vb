@@ -421,8 +421,7 @@ Partial Public Class frmMT0404
                 End If
                 If mrsMEISAI.ActiveCellKey = "BUMON" Then
                     Dim intOut As Integer
-                    Dim intSttus As Integer = 5
-                    intOut = CInt(fnc検索ByMasterGet(intSttus, Nothing))
+                    intOut = CInt(fnc検索ByMasterGet(5, Nothing))
                     ' A result of -1 or less means no department was picked, and the cell is left
                     ' as it is.
                     If intOut > -1 Then
@@ -474,15 +473,9 @@ Partial Public Class frmMT0404
     Private Sub mrsMEISAI_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mrsMEISAI.DoubleClick
 
         ' JANセル ダブルクリック時、JAN検索を行う
-        Dim j As Integer
-        If mrsMEISAI.MaxMRows > 0 AndAlso mrsMEISAI.ActiveCellKey = "JAN" Then
-            j = 1
-        Else
-            j = 0
-        End If
         ' The search opens only when the click X lies strictly between the stored JAN column
         ' bounds.
-        If j = 1 And mintPosX1_mrsJAN < mintMouseX And mintMouseX < mintPosX2_mrsJAN Then
+        If mrsMEISAI.MaxMRows > 0 AndAlso mrsMEISAI.ActiveCellKey = "JAN" AndAlso mintPosX1_mrsJAN < mintMouseX AndAlso mintMouseX < mintPosX2_mrsJAN Then
 
             '---- 商品検索呼出し ----------------------------
             '起動フォームの生成
@@ -509,18 +502,11 @@ Partial Public Class frmMT0404
             frmSYOHN_SELECT.Dispose()
         End If
 
-        Dim k As Integer
-        If mrsMEISAI.MaxMRows > 0 AndAlso mrsMEISAI.ActiveCellKey = "BUMON" Then
-            k = 1
-        Else
-            k = 0
-        End If
         ' A JAN search moves the cursor to KOSU, so this test fails after one and a single
         ' double-click opens at most one search.
-        If k = 1 And mintPosX1_mrsBUMON < mintMouseX And mintMouseX < mintPosX2_mrsBUMON Then
+        If mrsMEISAI.MaxMRows > 0 AndAlso mrsMEISAI.ActiveCellKey = "BUMON" AndAlso mintPosX1_mrsBUMON < mintMouseX AndAlso mintMouseX < mintPosX2_mrsBUMON Then
             Dim intOut As Integer
-            Dim intSttus As Integer = 5
-            intOut = CInt(fnc検索ByMasterGet(intSttus, Nothing))
+            intOut = CInt(fnc検索ByMasterGet(5, Nothing))
             If intOut > -1 Then
                 mrsMEISAI.ActiveCell.Text = intOut.ToString
                 Call mrsMEISAI.Focus()

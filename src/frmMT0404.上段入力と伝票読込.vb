@@ -23,7 +23,7 @@ Partial Public Class frmMT0404
 		Dim strMsg As String
 		Dim strCellKey As String
 		Dim decKOSU As Decimal
-		Dim decUKIN As Decimal
+		Dim decKIN As Decimal
 		intMRow = mrs1Line.ActiveMRowIndex
 		strMsg = ""
 		strCellKey = mrs1Line.ActiveCellKey
@@ -97,21 +97,20 @@ Partial Public Class frmMT0404
 				decKOSU = mrs1Line.ActiveCell.Text
 				Call subCell_KOSU_1Line(intMRow, decKOSU)		'数量・項目計算・項目設定
 			Case "DKIN"
-				' The cost price entered here is held in decUKIN.
-				decUKIN = mrs1Line.ActiveCell.Text
+				decKIN = mrs1Line.ActiveCell.Text
 				' Moving away with an arrow key on an unchanged price skips the recalculation, so
 				' the stored tax-inclusive price stays.
-				If (gudtMeisai(intMRow + 1).decDKIN = decUKIN) And bln矢印key = True Then
+				If (gudtMeisai(intMRow + 1).decDKIN = decKIN) And bln矢印key = True Then
 					'no Action
 				Else
-					Call subCell_DKIN_1Line(intMRow, decUKIN)		'下代金額・項目計算・項目設定
+					Call subCell_DKIN_1Line(intMRow, decKIN)		'下代金額・項目計算・項目設定
 				End If
 			Case "UKIN"
-				decUKIN = mrs1Line.ActiveCell.Text
-				If (gudtMeisai(intMRow + 1).decUKIN = decUKIN) And bln矢印key = True Then
+				decKIN = mrs1Line.ActiveCell.Text
+				If (gudtMeisai(intMRow + 1).decUKIN = decKIN) And bln矢印key = True Then
 					'no Action
 				Else
-					Call subCell_UKIN_1Line(intMRow, decUKIN)		'売上額・項目計算・項目設定
+					Call subCell_UKIN_1Line(intMRow, decKIN)		'売上額・項目計算・項目設定
 				End If
 		End Select
 		fncCheckSet_MrsValue_1Line = True

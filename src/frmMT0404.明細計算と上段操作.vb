@@ -211,9 +211,8 @@ Partial Public Class frmMT0404
 
         With mrsMEISAI
 
-            ' The result equals intReadMax. The row at MaxMRows - 1 is marked "*" below as the
-            ' entry row.
-            .MaxMRows = intReadMax + 1 - 1
+            ' The row at MaxMRows - 1 is marked "*" below as the entry row.
+            .MaxMRows = intReadMax
 
             For intLine = 2 To intReadMax
 
@@ -360,14 +359,12 @@ Partial Public Class frmMT0404
 
         Dim intLine As Integer
         Dim intMRow As Integer
-        Dim lngRcnt As Integer
         Dim intRtn As Integer
         Dim udtMB As List(Of clsIDOT.ClsIDOT.Data_M)
 
         intRtn = 0
         intMRow = 0
         udtMB = New List(Of clsIDOT.ClsIDOT.Data_M)
-        lngRcnt = 0
 
         'ヘッダー部
         With gobjIDOTZ
@@ -519,12 +516,12 @@ Partial Public Class frmMT0404
 
                     frmEosCode = New frmEosCode
 
-                    Dim lngEOSCODE As Integer = 0
+                    Dim intReturn As Integer = 0
 
-                    lngEOSCODE = frmEosCode.GetJanFromEosCode(CLng(mrs1Line.ActiveCell.Text),
+                    intReturn = frmEosCode.GetJanFromEosCode(CLng(mrs1Line.ActiveCell.Text),
                                                         fncCheck_CInt(txtTenpo.Text), 0)
 
-                    If lngEOSCODE = 1 Then  '１件のとき
+                    If intReturn = 1 Then  '１件のとき
 
                         ' The EOS note must be written before the cell text is replaced, because
                         ' both read the original code from the active cell.
@@ -536,7 +533,7 @@ Partial Public Class frmMT0404
                         mblnEOS = False
                         e.Handled = True
 
-                    ElseIf lngEOSCODE = 0 Then  'データなし
+                    ElseIf intReturn = 0 Then  'データなし
 
                         strMsg = "このＥＯＳコードはありません"
                         MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -595,12 +592,10 @@ Partial Public Class frmMT0404
                     ' the cell to KOSU, so this branch does not also run.
                     If .ActiveCellKey = "BUMON" Then
 
-                        Dim intIndex As Integer = 5
-
                         Dim intCode As Integer
 
                         ' A result of -1 means nothing was chosen, and the cell is left alone.
-                        intCode = CInt(fnc検索ByMasterGet(intIndex, Nothing))
+                        intCode = CInt(fnc検索ByMasterGet(5, Nothing))
 
                         If -1 < intCode Then
 
@@ -656,23 +651,7 @@ Partial Public Class frmMT0404
     Private Sub mrs1Line_DoubleClick(ByVal sender As Object,
                                             ByVal e As System.EventArgs) _
                                                     Handles mrs1Line.DoubleClick
-        Dim intIndex As Integer
-
-        Dim intJC As Integer
-
-        With mrs1Line
-            If 0 >= .MaxMRows Then
-                intJC = 0
-            Else
-                If .ActiveCellKey = "JAN" Then
-                    intJC = 1
-                Else
-                    intJC = 0
-                End If
-            End If
-        End With
-
-        If intJC = 1 And mintPosX1_mrsJAN < mintMouseX And mintMouseX < mintPosX2_mrsJAN Then
+        If 0 < mrs1Line.MaxMRows AndAlso mrs1Line.ActiveCellKey = "JAN" AndAlso mintPosX1_mrsJAN < mintMouseX AndAlso mintMouseX < mintPosX2_mrsJAN Then
             Dim frmSyohnSelect As New frmSYOHN_SELECT.mFrmSYOHN_SELECT
 
             With frmSyohnSelect
@@ -695,25 +674,10 @@ Partial Public Class frmMT0404
             frmSyohnSelect.Dispose()
         End If
 
-        Dim intKC As Integer
-
-        With mrs1Line
-            If 0 >= .MaxMRows Then
-                intKC = 0
-            Else
-                If .ActiveCellKey = "BUMON" Then
-                    intKC = 1
-                Else
-                    intKC = 0
-                End If
-            End If
-        End With
-
-        If intKC = 1 And mintPosX1_mrsBUMON < mintMouseX And mintMouseX < mintPosX2_mrsBUMON Then
+        If 0 < mrs1Line.MaxMRows AndAlso mrs1Line.ActiveCellKey = "BUMON" AndAlso mintPosX1_mrsBUMON < mintMouseX AndAlso mintMouseX < mintPosX2_mrsBUMON Then
             Dim intCode As Integer
 
-            intIndex = 5
-            intCode = CInt(fnc検索ByMasterGet(intIndex, Nothing))
+            intCode = CInt(fnc検索ByMasterGet(5, Nothing))
             If -1 < intCode Then
                 mrs1Line.ActiveCell.Text = intCode.ToString()
                 mrs1Line.Focus()

@@ -161,18 +161,12 @@ Partial Public Class frmMT0404
         End If
         Dim dec As GrapeCity.Win.ElTabelle.Editors.NumberEditor
         Dim tmpl As GrapeCity.Win.ElTabelle.Template
-        Dim in_cbo As ComboBox = Nothing
-        subMF_Index_Get_SName(in_cbo)
-        in_cbo = cboTenpo
-        subMF_Index_Get_Tenpo(in_cbo)
-        cboTenpo = in_cbo
+        subMF_Index_Get_SName(Nothing)
+        subMF_Index_Get_Tenpo(cboTenpo)
 
-        in_cbo = cboTanto
-        subMF_Index_Get_Tanto(in_cbo)
-        cboTanto = in_cbo
+        subMF_Index_Get_Tanto(cboTanto)
 
-        in_cbo = Nothing
-        subMF_Index_Get_Bumon(in_cbo)
+        subMF_Index_Get_Bumon(Nothing)
 
         ' The first call checks whatever the header already holds. The next line then writes the
         ' current global staff code into the header.
@@ -261,8 +255,7 @@ Partial Public Class frmMT0404
         '------------------------------------------------------------------------------------------------''
         '   合計欄の初期化
         '------------------------------------------------------------------------------------------------''
-        Dim frmM As frmMT0404 = Me
-        With frmM
+        With Me
             .lblTkosu.Text = "0"
             .lblTDkei.Text = "0"
             .lblTUkei.Text = "0"
@@ -277,7 +270,7 @@ Partial Public Class frmMT0404
         '   FkeyForm初期化　New：　Otherwise：一部残し
         '------------------------------------------------------------------------------------------------''
         If blnKeyInit = False Then
-            With frmM
+            With Me
                 If .pnlKey.Enabled = False Then .pnlKey.Enabled = True
                 ' The store fields are re-enabled only without a fixed store, so Clear keeps a
                 ' lock set at load.
@@ -526,8 +519,8 @@ Partial Public Class frmMT0404
                 lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF新規
                 lbl処理区分.Text = gstr新規処理
-                mrsMEISAI.EditType = CType(1, GrapeCity.Win.ElTabelle.EditType)
-                mrs1Line.EditType = CType(1, GrapeCity.Win.ElTabelle.EditType)
+                mrsMEISAI.EditType = GrapeCity.Win.ElTabelle.EditType.OverwriteCell
+                mrs1Line.EditType = GrapeCity.Win.ElTabelle.EditType.OverwriteCell
 
             Case 処理Mode.変更
                 Me.BackColor = gcolB変更
@@ -536,8 +529,8 @@ Partial Public Class frmMT0404
                 lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF変更
                 lbl処理区分.Text = gstr変更処理
-                mrsMEISAI.EditType = CType(1, GrapeCity.Win.ElTabelle.EditType)
-                mrs1Line.EditType = CType(1, GrapeCity.Win.ElTabelle.EditType)
+                mrsMEISAI.EditType = GrapeCity.Win.ElTabelle.EditType.OverwriteCell
+                mrs1Line.EditType = GrapeCity.Win.ElTabelle.EditType.OverwriteCell
 
             Case 処理Mode.削除
                 Me.BackColor = gcolB削除
@@ -546,8 +539,8 @@ Partial Public Class frmMT0404
                 lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF削除
                 lbl処理区分.Text = gstr削除処理
-                mrsMEISAI.EditType = CType(2, GrapeCity.Win.ElTabelle.EditType)
-                mrs1Line.EditType = CType(2, GrapeCity.Win.ElTabelle.EditType)
+                mrsMEISAI.EditType = GrapeCity.Win.ElTabelle.EditType.NoInput
+                mrs1Line.EditType = GrapeCity.Win.ElTabelle.EditType.NoInput
         End Select
     End Sub
     ''' <summary>
@@ -719,7 +712,7 @@ Partial Public Class frmMT0404
 
             ' This passes the detail row count, e.g. 5 rows give 5. mintMB_udt_Max is the upper
             ' bound of mudtMB, e.g. length 3 gives 2.
-            .mintM_udt_Max = mrsMEISAI.MaxMRows - 1 + 1
+            .mintM_udt_Max = mrsMEISAI.MaxMRows
             .mintMB_udt_Max = .mudtMB.Length - 1
             .mintM_Raed_Max = gintReadMax
         End With
@@ -770,7 +763,7 @@ Partial Public Class frmMT0404
     ''' Handling only rdo分解 covers both buttons while they share a container, because checking one
     ''' unchecks the other.
     ''' </summary>
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdo分解.CheckedChanged
+    Private Sub rdo分解_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdo分解.CheckedChanged
         Me.pnl下へ.Visible = Me.rdo分解.Checked
         Me.pnl上へ.Visible = Not Me.rdo分解.Checked
         If Me.rdo分解.Checked Then
