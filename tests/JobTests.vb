@@ -1,10 +1,10 @@
 ''' <summary>
-''' 業務ごとのテスト（J1～J16）：Sub Main と同じく frmMT0404 を起動し、画面の操作の経路で動かす
+''' 業務ごとのテスト：Sub Main と同じく frmMT0404 を起動し、画面の操作の経路で動かす
 ''' </summary>
 Public Class JobTests
     Inherits FormTest
 
-    <Fact> Public Sub J1_起動するとヘッダーとファンクションと新規モード()
+    <Fact> Public Sub 起動するとヘッダーとファンクションと新規モード()
         mfrm = fncStart()
         With mfrm
             Assert.Equal("MT0404 組替入力", .Text)
@@ -20,7 +20,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J2_新規の分解と統合を明細と符号つきで登録()
+    <Fact> Public Sub 新規の分解と統合を明細と符号つきで登録()
         For Each bln統合 As Boolean In {False, True}
             mfrm = fncStart()
             mfrm.rdo統合.Checked = bln統合
@@ -42,7 +42,7 @@ Public Class JobTests
         subKey(mfrm.txtDenp, Keys.Enter)
     End Sub
 
-    <Fact> Public Sub J3_変更は呼び出した伝票を書き換える()
+    <Fact> Public Sub 変更は呼び出した伝票を書き換える()
         mfrm = fncStart()
         sub伝票呼出(Keys.F7)
         With mfrm
@@ -59,7 +59,7 @@ Public Class JobTests
         Assert.Equal("20261220,2.00,2000.00;20261220,-2.00,-600.00;20261220,-1.00,-200.00", fncDB("SELECT DDATE, KOSU, DKEI FROM IDOTZ ORDER BY GYO"))
     End Sub
 
-    <Fact> Public Sub J4_削除は呼び出した伝票を消す()
+    <Fact> Public Sub 削除は呼び出した伝票を消す()
         mfrm = fncStart()
         sub伝票呼出(Keys.F8)
         Assert.Equal("削除", mfrm.lbl処理区分.Text)
@@ -69,7 +69,7 @@ Public Class JobTests
         Assert.Equal("", fncDB("SELECT SEQ FROM IDOTZ"))
     End Sub
 
-    <Fact> Public Sub J5_F11の伝票検索で選んだ伝票を表示()
+    <Fact> Public Sub F11の伝票検索で選んだ伝票を表示()
         mfrm = fncStart()
         subNewSlip(mfrm)
         subAnswer(fncPassWord("9999"))
@@ -86,7 +86,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J6_F3で中止_F6で新規に戻る()
+    <Fact> Public Sub F3で中止_F6で新規に戻る()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
@@ -104,7 +104,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J7_担当者変更はパスワードを確かめ_F1終了で共通設定へ書き戻す()
+    <Fact> Public Sub 担当者変更はパスワードを確かめ_F1終了で共通設定へ書き戻す()
         mfrm = fncStart()
         subAnswer(fncPick("2"), fncPassWord("1234"))
         subKey(mfrm, Keys.ShiftKey, Keys.F1)
@@ -117,7 +117,7 @@ Public Class JobTests
         Assert.Contains("<Xml担当Level>2</Xml担当Level>", strXml)
     End Sub
 
-    <Fact> Public Sub J8_店舗の検索とコンボ()
+    <Fact> Public Sub 店舗の検索とコンボ()
         mfrm = fncStart()
         With mfrm
             subAnswer(fncPick("2"))
@@ -141,7 +141,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J9_カレンダーで日付を選ぶ()
+    <Fact> Public Sub カレンダーで日付を選ぶ()
         mfrm = fncStart()
         subAnswer(Sub(f)
                       fncFind(Of MonthCalendar)(f).SetDate(#12/1/2026#)
@@ -151,7 +151,7 @@ Public Class JobTests
         Assert.Equal("2026/12/01", mfrm.txtSDate.Text)
     End Sub
 
-    <Fact> Public Sub J10_商品検索で選んだ商品を入れる()
+    <Fact> Public Sub 商品検索で選んだ商品を入れる()
         mfrm = fncStart()
         subKey(mfrm.txtDenp, Keys.Enter)
         subAnswer(fncPick("4900000000028", "タオル"))
@@ -161,7 +161,7 @@ Public Class JobTests
         Assert.Equal("KOSU", mfrm.mrs1Line.ActiveCellKey)
     End Sub
 
-    <Fact> Public Sub J11_EOSコードは1件ならすぐ_複数は選択_無ければメッセージ()
+    <Fact> Public Sub EOSコードは1件ならすぐ_複数は選択_無ければメッセージ()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
@@ -183,7 +183,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J12_Endキーでチェックディジットを付ける()
+    <Fact> Public Sub Endキーでチェックディジットを付ける()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
@@ -200,7 +200,7 @@ Public Class JobTests
         End With
     End Sub
 
-    <Fact> Public Sub J13_商品コード0は部門扱いの行()
+    <Fact> Public Sub 商品コード0は部門扱いの行()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
@@ -223,7 +223,7 @@ Public Class JobTests
         Assert.Equal("0,10,1,-1.00,-500.00,-540.00", fncDB("SELECT JAN, BUMON, TAXKUBN, KOSU, DKEI, DKEIS FROM IDOTZ WHERE GYO = 2"))
     End Sub
 
-    <Fact> Public Sub J14_削除チェックの行は合計と登録から外れる()
+    <Fact> Public Sub 削除チェックの行は合計と登録から外れる()
         mfrm = fncStart()
         With mfrm
             subKey(.txtDenp, Keys.Enter)
@@ -251,7 +251,7 @@ Public Class JobTests
         subKey(mfrm, Keys.ShiftKey, Keys.F5)
     End Sub
 
-    <Fact> Public Sub J15_運用設定を変えると次の起動で使われ_パスワード違いは保存しない()
+    <Fact> Public Sub 運用設定を変えると次の起動で使われ_パスワード違いは保存しない()
         Dim strFile As String = IO.Path.Combine(gstrDir, "INI", "MT0404_組替入力.xml")
         mfrm = fncStart()
         Dim strOrg As String = IO.File.ReadAllText(strFile)
@@ -274,7 +274,7 @@ Public Class JobTests
         Assert.Equal(0, gudt項目Data(KeyCtrl.備考).intInit)
     End Sub
 
-    <Fact> Public Sub J16_Enterと矢印で項目を移り_Shiftで13から24のキー()
+    <Fact> Public Sub Enterと矢印で項目を移り_Shiftで13から24のキー()
         mfrm = fncStart()
         With mfrm
             .txtTenpo.Focus()
